@@ -606,14 +606,14 @@ Public Class StoreLocatorControl
     End Sub
 
     Private Sub XMLReader(ByVal strXML As String)
-        Dim reader As Xml.XmlTextReader = Nothing
+        Dim reader As System.Xml.XmlTextReader = Nothing
         Dim ds As New Data.DataSet
         Dim strmReader As System.IO.StringReader
         Dim dv As Data.DataView
         Try
             If strXML <> "" Then
                 strmReader = New System.IO.StringReader(strXML)
-                reader = New Xml.XmlTextReader(strmReader)
+                reader = New System.Xml.XmlTextReader(strmReader)
                 reader.XmlResolver = Nothing
                 ds.ReadXml(reader)
 

@@ -11,7 +11,7 @@ Partial Public Class logout
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents Menu1 As Global.live_Menu
+    Protected WithEvents Menu1 As Global.StoreLocatorAdminV2.live_Menu
 
     '''<summary>
     '''Footer1 control.
@@ -20,7 +20,7 @@ Partial Public Class logout
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents Footer1 As Global.live_Footer
+    Protected WithEvents Footer1 As Global.StoreLocatorAdminV2.live_Footer
 
     '''<summary>
     '''Form1 control.

@@ -11,7 +11,7 @@ Partial Public Class preview
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents Header1 As Global.live_Header
+    Protected WithEvents Header1 As Global.StoreLocatorAdminV2.live_Header
 
     '''<summary>
     '''Menu1 control.
@@ -20,7 +20,7 @@ Partial Public Class preview
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents Menu1 As Global.live_Menu
+    Protected WithEvents Menu1 As Global.StoreLocatorAdminV2.live_Menu
 
     '''<summary>
     '''Preview1 control.
@@ -29,7 +29,7 @@ Partial Public Class preview
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents Preview1 As Global.PreviewAdmin
+    Protected WithEvents Preview1 As Global.StoreLocatorAdminV2.PreviewAdmin
 
     '''<summary>
     '''Footer1 control.
@@ -38,7 +38,7 @@ Partial Public Class preview
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents Footer1 As Global.live_Footer
+    Protected WithEvents Footer1 As Global.StoreLocatorAdminV2.live_Footer
 
     '''<summary>
     '''Form1 control.

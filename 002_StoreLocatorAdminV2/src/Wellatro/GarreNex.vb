@@ -5,7 +5,7 @@ Imports System.Net
 Imports System.Security.Cryptography
 Imports System.Text
 Imports System.Web
-Imports StoreLocatorAdminV2.Lookup
+Imports StoreLocatorAdminV2.Wellatro.Lookup
 
 
 Namespace Wellatro

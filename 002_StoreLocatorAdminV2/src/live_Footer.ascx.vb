@@ -1,0 +1,4 @@
+Public Class live_Footer
+    Inherits System.Web.UI.UserControl
+
+End Class

@@ -1,0 +1,4 @@
+Public Class live_Header
+    Inherits System.Web.UI.UserControl
+
+End Class

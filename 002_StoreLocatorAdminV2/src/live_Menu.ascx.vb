@@ -1,0 +1,4 @@
+Public Class live_Menu
+    Inherits System.Web.UI.UserControl
+
+End Class
