@@ -120,3 +120,11 @@ Public Class Db
         End Using
     End Function
 End Class
+
+''' <summary>What the loopback mail server received (start.sh logs every message to .run/mail.log).</summary>
+Public Class Mail
+    Public Shared Function Log() As String
+        Dim path = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", ".run", "mail.log")
+        Return If(IO.File.Exists(path), IO.File.ReadAllText(path), "")
+    End Function
+End Class

@@ -1313,11 +1313,13 @@ Namespace Wellatro
         Public Function SendMail(ByVal oEmail As Email) As Boolean
             Dim oClient As System.Net.Mail.SmtpClient = New System.Net.Mail.SmtpClient
             Dim oMsg As System.Net.Mail.MailMessage = New System.Net.Mail.MailMessage
-            Dim strSMTPServerName As String = "mail.example"
+            Dim strSMTPServerName As String = System.Configuration.ConfigurationManager.AppSettings("strSMTPServerName")
             Try
                 oClient.Host = strSMTPServerName
                 oMsg.To.Add(oEmail.Send_To)
-                oMsg.CC.Add(oEmail.Cc)
+                If oEmail.Cc <> "" Then
+                    oMsg.CC.Add(oEmail.Cc)
+                End If
                 oMsg.Bcc.Add("staff@mail.example")
                 oMsg.Bcc.Add("sales@mail.example")
                 If oEmail.From = "" Then
