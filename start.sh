@@ -43,6 +43,13 @@ if ! pgrep -f "smtpd -n -c DebuggingServer 127.0.0.1:2525" >/dev/null; then
   nohup /usr/bin/python3 -W ignore -u -m smtpd -n -c DebuggingServer 127.0.0.1:2525 >>"$RUN/mail.log" 2>&1 &
 fi
 
+# Stand-in for the vendor's account server (stubs/AccountServer, evtadordesktop.aspx posts accounts to it):
+# each account it takes is appended to .run/accounts.log.
+dotnet build stubs/AccountServer/AccountServer.vbproj -nologo -v q
+if ! pgrep -f "AccountServer/bin/AccountServer.exe" >/dev/null; then
+  nohup mono stubs/AccountServer/bin/AccountServer.exe .run/accounts.log >>"$RUN/accountserver.log" 2>&1 &
+fi
+
 # The hosted site runs from a copy of the web root whose web.config selects hosted mode and its database.
 if [ "$MODE" = hosted ]; then
   WEBROOT=$RUN/hosted PORT=8081 FCGI=9001

@@ -270,19 +270,19 @@ Public Class LiveUserMaintenance
             If e.Item.ItemType = ListItemType.Header Then
 
                 If Not GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0)("HEADERCOLOR"), True) = "" Then
-                    e.Item.BackColor = Color.FromName(GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0)("HEADERCOLOR"), True))
+                    e.Item.BackColor = ColorTranslator.FromHtml(GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0)("HEADERCOLOR"), True))
                 End If
 
             ElseIf e.Item.ItemType = ListItemType.Item Then
 
                 If Not GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0)("ODDCOLOR"), True) = "" Then
-                    e.Item.BackColor = Color.FromName(GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0)("ODDCOLOR"), True))
+                    e.Item.BackColor = ColorTranslator.FromHtml(GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0)("ODDCOLOR"), True))
                 End If
 
             ElseIf e.Item.ItemType = ListItemType.AlternatingItem Then
 
                 If Not GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0)("EVENCOLOR"), True) = "" Then
-                    e.Item.BackColor = Color.FromName(GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0)("EVENCOLOR"), True))
+                    e.Item.BackColor = ColorTranslator.FromHtml(GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0)("EVENCOLOR"), True))
                 End If
             End If
 
@@ -327,6 +327,8 @@ Public Class LiveUserMaintenance
     End Function
 
     Public Sub dgUser_OnItemCreated(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs)
+        ' Pager items are skipped before FindControl: on Mono it leaves their page links unfindable when they post back.
+        If e.Item.ItemType = ListItemType.Pager Then Exit Sub
         Dim btnDelete As Button = CType(e.Item.FindControl("btnIDelete"), Button)
         Try
             btnDelete.Attributes.Add("onclick", "return confirm(""Are you sure you want to delete the selected record?"")")

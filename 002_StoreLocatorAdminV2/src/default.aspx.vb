@@ -167,8 +167,9 @@ Public Class live_default
                     Session("WebUserName") = GarreNex.DBNull(sd.Tables(0).Rows(0)("WEBUSERNAME"), True)
                     Session("WebUserID") = GarreNex.DBNull(sd.Tables(0).Rows(0)("WEBUSERID"), False)
                     ' StoreLimit is stored only for hosted accounts. Single-company sign-in sets
-                    ' only UserName and UserID.
+                    ' only UserName, UserID and Configuration.
                     Session("StoreLimit") = GarreNex.DBNull(sd.Tables(0).Rows(0)("STORELIMIT"), False)
+                    Session("Configuration") = GarreNex.getConfiguration(New Wellatro.Lookup.Configuration With {.UserID = Session("WebUserID")})
                     Response.Redirect("storelocatoradmin.aspx")
                 Else
                     Response.Redirect("activate.aspx")
@@ -208,6 +209,7 @@ Public Class live_default
                 If GarreNex.DBNull(sd.Tables(0).Rows(0)("ISACTIVE"), False) = 1 Then
                     Session("UserName") = GarreNex.DBNull(sd.Tables(0).Rows(0)("USERNAME"), True)
                     Session("UserID") = GarreNex.DBNull(sd.Tables(0).Rows(0)("USERID"), False)
+                    Session("Configuration") = GarreNex.getConfiguration(New Wellatro.Lookup.Configuration With {.UserID = 1})
                     Response.Redirect("storelocatoradmin.aspx")
                 Else
                     lblMessage.Text = "Status: Invalid user name or password."

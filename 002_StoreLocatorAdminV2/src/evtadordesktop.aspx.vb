@@ -88,7 +88,7 @@ Public Class evtadordesktop
         Dim Acct5 As Integer = 0
         Dim Acct16 As Integer = 0
         Dim Acct18 As Integer = 0
-        Dim strAWASURL As String = "http://www.vendor.example/awas.asp"
+        Dim strAWASURL As String = System.Configuration.ConfigurationManager.AppSettings("strAWASURL")
         Dim strPOSTDATA As String = ""
         Dim myCookieJar As New System.Net.CookieContainer
         Dim strMode As String

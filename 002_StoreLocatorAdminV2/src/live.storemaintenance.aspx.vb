@@ -160,15 +160,15 @@ Public Class live_StoreMaintenance
         Try
             If e.Item.ItemType = ListItemType.Header Then
                 If GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("HEADERCOLOR"), True) <> "" Then
-                    e.Item.BackColor = System.Drawing.Color.FromName(GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("HEADERCOLOR"), True))
+                    e.Item.BackColor = System.Drawing.ColorTranslator.FromHtml(GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("HEADERCOLOR"), True))
                 End If
             ElseIf e.Item.ItemType = ListItemType.Item Then
                 If GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("ODDCOLOR"), True) <> "" Then
-                    e.Item.BackColor = System.Drawing.Color.FromName(GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("ODDCOLOR"), True))
+                    e.Item.BackColor = System.Drawing.ColorTranslator.FromHtml(GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("ODDCOLOR"), True))
                 End If
             ElseIf e.Item.ItemType = ListItemType.AlternatingItem Then
                 If GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("EVENCOLOR"), True) <> "" Then
-                    e.Item.BackColor = System.Drawing.Color.FromName(GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("EVENCOLOR"), True))
+                    e.Item.BackColor = System.Drawing.ColorTranslator.FromHtml(GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("EVENCOLOR"), True))
                 End If
             End If
 
@@ -432,12 +432,14 @@ Public Class live_StoreMaintenance
     End Sub
 
     ''' <summary>
-    ''' Header, footer and pager items have no btnDelete, so FindControl returns Nothing. The
-    ''' resulting exception is swallowed, which skips those items.
+    ''' Header and footer items have no btnDelete, so FindControl returns Nothing. The
+    ''' resulting exception is swallowed, which skips those items. Pager items are skipped before
+    ''' FindControl: on Mono it leaves their page links unfindable when they post back.
     ''' </summary>
     Public Sub dsStore_OnItemCreated(ByVal sender As Object, ByVal e As DataGridItemEventArgs)
         'Add Client-Side ONCLICK Event
         Dim btnDelete As Button
+        If e.Item.ItemType = ListItemType.Pager Then Exit Sub
         btnDelete = e.Item.FindControl("btnDelete")
         Try
             ' Returning false from confirm cancels the postback, so nothing is deleted when

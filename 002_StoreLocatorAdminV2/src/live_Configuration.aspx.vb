@@ -181,6 +181,8 @@ Partial Class live_Configuration
             If txtHeadingText.Text = "" Then
                 strTemp = strTemp & "Heading text cannot be empty." & vbCrLf
             End If
+            lblMessage.Text = strTemp
+            Return strTemp = ""
 
         Catch ex As Exception
             Response.Write("Validation-" & ex.Message)
@@ -511,7 +513,7 @@ Partial Class live_Configuration
 
     Private Sub btnSubmit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSubmit.Click
 
-        SaveSetting()
+        If Validation() Then SaveSetting()
     End Sub
 
     Private Sub SaveSetting()

@@ -155,8 +155,8 @@ Public Class samplecode
                     SampleLinkSource = SampleLinkSource & DefaultDistanceTemp
                     SampleLinkSource = SampleLinkSource & DefaultRecordTemp
                     SampleLinkSource = SampleLinkSource & "<TR>" & vbCrLf
-                    ' The customer's WebUserID travels in the pasted form as uid.
-                    SampleLinkSource += "<TD><INPUT id=""Hidden1"" type=""hidden"" value=""" & Session("WebUserID") & """ name=""uid""></TD>" & vbCrLf
+                    ' The customer's WebUserID travels in the pasted form as uid; single-company mode uses user 1.
+                    SampleLinkSource += "<TD><INPUT id=""Hidden1"" type=""hidden"" value=""" & IIf(Application("Live") = True, Session("WebUserID"), 1) & """ name=""uid""></TD>" & vbCrLf
                     SampleLinkSource = SampleLinkSource & "<TD>" & vbCrLf
                     ' Go was HTML-encoded above, so a quote in the label is encoded and cannot end
                     ' the value attribute.

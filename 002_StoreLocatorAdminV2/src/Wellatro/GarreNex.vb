@@ -183,15 +183,15 @@ Namespace Wellatro
         Public Function getStoreCount(ByVal oStore As Store) As Object
             Dim oExc As Exception
             Dim oDS As New DataSet
-            strSQL = " SELECT COUNT(ID) FROM STORE_TABLE_1 UNION "
-            strSQL += " SELECT COUNT(ID) FROM STORE_TABLE_2 UNION "
-            strSQL += " SELECT COUNT(ID) FROM STORE_TABLE_3 UNION "
-            strSQL += " SELECT COUNT(ID) FROM STORE_TABLE_4 UNION "
-            strSQL += " SELECT COUNT(ID) FROM STORE_TABLE_5 UNION "
-            strSQL += " SELECT COUNT(ID) FROM STORE_TABLE_6 UNION "
-            strSQL += " SELECT COUNT(ID) FROM STORE_TABLE_7 UNION "
-            strSQL += " SELECT COUNT(ID) FROM STORE_TABLE_8 UNION "
-            strSQL += " SELECT COUNT(ID) FROM STORE_TABLE_9 UNION "
+            strSQL = " SELECT COUNT(ID) FROM STORE_TABLE_1 UNION ALL "
+            strSQL += " SELECT COUNT(ID) FROM STORE_TABLE_2 UNION ALL "
+            strSQL += " SELECT COUNT(ID) FROM STORE_TABLE_3 UNION ALL "
+            strSQL += " SELECT COUNT(ID) FROM STORE_TABLE_4 UNION ALL "
+            strSQL += " SELECT COUNT(ID) FROM STORE_TABLE_5 UNION ALL "
+            strSQL += " SELECT COUNT(ID) FROM STORE_TABLE_6 UNION ALL "
+            strSQL += " SELECT COUNT(ID) FROM STORE_TABLE_7 UNION ALL "
+            strSQL += " SELECT COUNT(ID) FROM STORE_TABLE_8 UNION ALL "
+            strSQL += " SELECT COUNT(ID) FROM STORE_TABLE_9 UNION ALL "
             strSQL += " SELECT COUNT(ID) FROM STORE_TABLE_10 "
             If strConnType.ToLower = "access" Or strConnType.ToLower = "mysql" Then
                 Dim oConn As OdbcConnection = Nothing
@@ -1334,7 +1334,7 @@ Namespace Wellatro
                 oMsg.Subject = oEmail.Subject
                 oMsg.Body = oEmail.Body
                 If oEmail.Attachment_Path <> "" Then
-                    oMsg.Attachments.Add(oEmail.Attachment_Path)
+                    oMsg.Attachments.Add(New System.Net.Mail.Attachment(oEmail.Attachment_Path))
                 End If
                 oClient.Send(oMsg)
                 Return True
