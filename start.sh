@@ -25,13 +25,13 @@ fi
 
 dotnet build "$SITE/StoreLocatorAdminV2.vbproj" -nologo -v q
 
-# The database: created and loaded only where it is absent.
+# The database: created and loaded only where its tables are absent.
 if ! mariadb-admin ping --silent 2>/dev/null; then
   service mariadb start >/dev/null
 fi
 load() { # database, extra files
   local name=$1; shift
-  if ! mariadb -uroot -e "USE $name" 2>/dev/null; then
+  if ! mariadb -uroot "$name" -e "SELECT 1 FROM USER_TABLE LIMIT 1" >/dev/null 2>&1; then
     mariadb -uroot < "$DB/create.sql"
     cat "$DB/schema.sql" "$DB/seed.sql" "$@" | mariadb -uroot "$name"
   fi
