@@ -124,7 +124,12 @@ End Class
 ''' <summary>What the loopback mail server received (start.sh logs every message to .run/mail.log).</summary>
 Public Class Mail
     Public Shared Function Log() As String
-        Dim path = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", ".run", "mail.log")
+        Dim path = RunFile("mail.log")
         Return If(IO.File.Exists(path), IO.File.ReadAllText(path), "")
+    End Function
+
+    ''' <summary>The path of a file that start.sh's servers write under .run/.</summary>
+    Public Shared Function RunFile(ByVal name As String) As String
+        Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", ".run", name)
     End Function
 End Class

@@ -5,7 +5,7 @@ Imports Xunit
 ''' <summary>The locator's settings (live_Configuration.aspx) and labels (keyword.aspx) for user 1, as the locator, the preview and the snippet show them.</summary>
 Public Class ConfigurationTests
 
-    Private Shared Function Setting(ByVal column As String) As Object
+    Friend Shared Function Setting(ByVal column As String) As Object
         Return Db.Scalar("SELECT " & column & " FROM CONFIGURATION_TABLE WHERE USERID = 1")
     End Function
 

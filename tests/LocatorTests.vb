@@ -30,12 +30,8 @@ Public Class LocatorTests
 
     ''' <summary>Clicks the grid's pager link to page 2.</summary>
     Private Shared Sub PageTwo(ByVal b As Browser)
-        b.Post("", "__EVENTTARGET", Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*)&#39;,&#39;&#39;\)"">2</a>").Groups(1).Value)
+        b.Post("", "__EVENTTARGET", StoreTests.PageLink(b, "2"))
     End Sub
-
-    Private Shared Function Setting(ByVal column As String) As String
-        Return Db.Scalar("SELECT " & column & " FROM CONFIGURATION_TABLE WHERE USERID = 1").ToString()
-    End Function
 
     <Fact>
     Public Sub VisitorUrlListsTheNearestStoresFirstWithDistancesAndPagesOn()
@@ -54,13 +50,13 @@ Public Class LocatorTests
         v.Get("locator.aspx?uid=1")
         v.Post("", "__EVENTTARGET", "Locator1$hplAdvance")
         v.Post("Locator1$btnCity", "Locator1$txtCity", "", "Locator1$txtState", "")
-        Assert.Equal(Setting("MSGMISSINGPARAM"), v.Text("Locator1_lblMessage"))
+        Assert.Equal(ConfigurationTests.Setting("MSGMISSINGPARAM").ToString(), v.Text("Locator1_lblMessage"))
         v.Post("Locator1$btnCity", "Locator1$txtCity", "recib", "Locator1$txtState", "P")
         Assert.Equal({"lt-a"}, Rows(v))
 
         v.Post("", "__EVENTTARGET", "Locator1$hplBasic")
         v.Post("Locator1$btnZipCode", "Locator1$txtZIPCode", "99999")
-        Assert.Equal(Setting("MSGRESULTEMPTY"), v.Text("Locator1_lblMessage"))
+        Assert.Equal(ConfigurationTests.Setting("MSGRESULTEMPTY").ToString(), v.Text("Locator1_lblMessage"))
         Assert.Empty(Cells(v, "lblIName"))
     End Sub
 

@@ -19,7 +19,7 @@ Public Class OrderTests
 
     ''' <summary>The accounts the account server stand-in took (start.sh has it write .run/accounts.log).</summary>
     Private Shared Function AccountsPosted(ByVal email As String) As String()
-        Dim path = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", ".run", "accounts.log")
+        Dim path = Mail.RunFile("accounts.log")
         Return If(IO.File.Exists(path), IO.File.ReadAllLines(path), {}).Where(Function(l) l.StartsWith(email & vbTab)).ToArray()
     End Function
 
