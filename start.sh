@@ -54,7 +54,7 @@ fi
 if [ "$MODE" = hosted ]; then
   WEBROOT=$RUN/hosted PORT=8081 FCGI=9001
   rm -rf "$WEBROOT"; cp -r "$SITE" "$WEBROOT"; rm -rf "$WEBROOT/obj"
-  sed -i 's/"strLive" value="False"/"strLive" value="True"/; s/Database=storelocator;/Database=storelocator_live;/g' "$WEBROOT/web.config"
+  sed -i 's/"strLive" value="False"/"strLive" value="True"/; s/Database=storelocator;/Database=storelocator_live;/g; s#127.0.0.1:8080/script/#127.0.0.1:8081/script/#' "$WEBROOT/web.config"
 else
   WEBROOT=$SITE PORT=8080 FCGI=9000
 fi

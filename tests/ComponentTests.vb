@@ -44,17 +44,19 @@ Public Class ComponentTests
         AddStore("aguadilla", "00603")
         AddStore("adjuntas", "00601")
         AddStore("boston", "02108", preferred:=1, category:="outlet")
+        AddStore("aguada", "00602", preferred:=1)
         AddStore("hidden", "00601", hidden:=1)
         AddStore("nowhere", "99999")
 
         Dim all = Rows(Component.GetStoreLocator("00601", 0, 0, "", User))
-        Assert.Equal("boston,adjuntas,arecibo,aguadilla,nowhere", Names(Component.GetStoreLocator("00601", 0, 0, "", User)))
-        Assert.Equal("adjuntas@0", all(1))
-        Assert.Equal("nowhere@9999", all(4))
-        Assert.InRange(Double.Parse(all(2).Split("@"c)(1), Globalization.CultureInfo.InvariantCulture), 15, 30)
+        Assert.Equal("aguada,boston,adjuntas,arecibo,aguadilla,nowhere", Names(Component.GetStoreLocator("00601", 0, 0, "", User)))
+        Assert.Equal("adjuntas@0", all(2))
+        Assert.Equal("nowhere@9999", all(5))
+        Assert.InRange(Double.Parse(all(3).Split("@"c)(1), Globalization.CultureInfo.InvariantCulture), 15, 30)
 
-        Assert.Equal("adjuntas,arecibo,aguadilla", Names(Component.GetStoreLocator("00601", 0, 60, "", User)))
-        Assert.Equal("boston,adjuntas", Names(Component.GetStoreLocator("00601", 2, 0, "", User)))
+        ' The radius cut keeps the preferred store first, though it is farther than the others.
+        Assert.Equal("aguada,adjuntas,arecibo,aguadilla", Names(Component.GetStoreLocator("00601", 0, 60, "", User)))
+        Assert.Equal("aguada,boston", Names(Component.GetStoreLocator("00601", 2, 0, "", User)))
         Assert.Equal("boston", Names(Component.GetStoreLocator("00601", 0, 0, "'outlet'", User)))
         Assert.Equal("", Component.GetStoreLocator("", 0, 0, "", User))
     End Sub

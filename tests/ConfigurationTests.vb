@@ -1,3 +1,4 @@
+Imports Jint
 Imports System.Net
 Imports System.Text.RegularExpressions
 Imports Xunit
@@ -45,15 +46,29 @@ Public Class ConfigurationTests
             Assert.Contains("<INPUT id=""Hidden1"" type=""hidden"" value=""1"" name=""uid"">", snippet)
             Assert.Contains("<INPUT type=""submit"" value=""cf-go""", snippet)
 
-            ' A visitor submits the snippet on the host page: its form names no action, so it posts to that page.
+            ' The snippet loads the site's own script from the configured address.
+            Dim script = Regex.Match(snippet, "<script src=""([^""]*)""></script>").Groups(1).Value
+            Assert.Equal(Browser.SingleSite & "script/storelocator.js", script)
             Dim v As New Browser()
             v.Get("locator.aspx")
             Assert.Equal("25", Selected(v, "Locator1_ddlMiles"))
             Assert.Equal("cf-go", Value(v, "Locator1_btnZipCode"))
             v.Post("Locator1$btnZipCode")
             Assert.Equal("cf: no ZIP", v.Text("Locator1_lblMessage"))
-            v.Html = snippet
-            v.Post("Submit", "zip", "00601", "range", "25", "record", "50")
+
+            ' A visitor submits the snippet on the customer's page: the script, run there, sends the visitor to the
+            ' locator with the position of the chosen distance (5 here), or -1 once its box is unchecked.
+            Dim customerPage As New Engine()
+            customerPage.Execute("var window = { location: {} }, document = { getElementsByTagName: function () { return [{ src: '" & script & "' }]; } };")
+            customerPage.Execute(v.Get(script))
+            customerPage.Execute("var form = { zip: { value: '00601' }, chkRange: { checked: true }, range: { selectedIndex: 0 }, chkRecord: { checked: true }, record: { selectedIndex: 2 }, uid: { value: '1' } };")
+            Assert.False(customerPage.Evaluate("storelocator(form)").AsBoolean())
+            Dim href = customerPage.Evaluate("window.location.href").AsString()
+            Assert.Equal(Browser.SingleSite & "locator.aspx?zip=00601&range=0&record=2&uid=1", href)
+            v.Get(href)
+            Assert.DoesNotContain(">cf-store<BR></span>", v.Html)
+            customerPage.Execute("form.chkRange.checked = false; storelocator(form);")
+            v.Get(customerPage.Evaluate("window.location.href").AsString())
             Assert.Contains(">cf-store<BR></span>", v.Html)
             Assert.Contains(">15.52 cf-miles</span>", v.Html)
         Finally

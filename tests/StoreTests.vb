@@ -96,6 +96,9 @@ Public Class StoreTests
             Assert.Equal("st-a,st-b", Listed(b))
             b.Post("", "__EVENTTARGET", PageLink(b, "2"))
             Assert.Equal("st-c", Listed(b))
+            ' A narrower search from page 2 shows its result from the first page.
+            b.Post("btnSearch", "txtZipCode", "00603")
+            Assert.Equal("st-b", Listed(b))
         Finally
             Db.Execute("UPDATE CONFIGURATION_TABLE SET ADMINMAXRECORD = ? WHERE USERID = 1", pageSize)
         End Try

@@ -421,13 +421,14 @@ Public NotInheritable Class Component
 
     Private Shared Function FilterRadius(ByVal ds As DataSet, ByVal dblRadius As Double) As DataSet
         Dim dsFilter As DataSet = ds.Clone()
-        ' The sentinel value 9999 passes only when the radius is at least 9999.
-        Dim arrData() As DataRow = ds.Tables(0).Select("DISTANCE <=" & dblRadius)
+        ' The sentinel value 9999 passes only when the radius is at least 9999. Rows are copied in
+        ' their sorted order: Select with a filter alone orders them by the filtered column on Mono.
+        Dim arrData() As DataRow = ds.Tables(0).Select()
 
         Try
             Dim sTempRow As DataRow
             For Each sTempRow In arrData
-                dsFilter.Tables(0).ImportRow(sTempRow)
+                If sTempRow("DISTANCE") <= dblRadius Then dsFilter.Tables(0).ImportRow(sTempRow)
             Next
             Return dsFilter
 

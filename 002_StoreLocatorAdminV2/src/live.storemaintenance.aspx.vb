@@ -128,9 +128,10 @@ Public Class live_StoreMaintenance
             End If
 
             dgStore.DataSource = dsStore
-            ' Binding fails when CurrentPageIndex is past the last page of the new result, for
-            ' example after a narrower search or deleting the only row on the last page.
-            ' Retrying from page 0 recovers.
+            ' When CurrentPageIndex is past the last page of the new result, for example after a
+            ' narrower search or deleting the only row on the last page, the first page is shown
+            ' again. .NET's DataBind throws there and is retried from page 0; Mono's binds no rows.
+            If dgStore.CurrentPageIndex * dgStore.PageSize >= dsStore.Tables(0).Rows.Count Then dgStore.CurrentPageIndex = 0
             Try
                 dgStore.DataBind()
             Catch ex As Exception

@@ -144,7 +144,7 @@ Public Class samplecode
                             End If
                         End If
                     End If
-                    SampleLinkSource = "<script src=""http://scripts.locator.example/script/storelocator.js""></script>" & vbCrLf
+                    SampleLinkSource = "<script src=""" & System.Configuration.ConfigurationManager.AppSettings("strScriptURL") & """></script>" & vbCrLf
                     SampleLinkSource = SampleLinkSource & "<FORM onsubmit=""return storelocator(this);"" method=""post"">" & vbCrLf
                     SampleLinkSource = SampleLinkSource & "<TABLE cellSpacing=""1"" cellPadding=""1"" width=""450"" border=""0"">" & vbCrLf
                     SampleLinkSource = SampleLinkSource & "<TR>" & vbCrLf
