@@ -48,8 +48,8 @@ Public Class ComponentTests
         AddStore("hidden", "00601", hidden:=1)
         AddStore("nowhere", "99999")
 
-        Dim all = Rows(Component.GetStoreLocator("00601", 0, 0, "", User))
-        Assert.Equal("aguada,boston,adjuntas,arecibo,aguadilla,nowhere", Names(Component.GetStoreLocator("00601", 0, 0, "", User)))
+        Dim xml = Component.GetStoreLocator("00601", 0, 0, "", User), all = Rows(xml)
+        Assert.Equal("aguada,boston,adjuntas,arecibo,aguadilla,nowhere", Names(xml))
         Assert.Equal("adjuntas@0", all(2))
         Assert.Equal("nowhere@9999", all(5))
         Assert.InRange(Double.Parse(all(3).Split("@"c)(1), Globalization.CultureInfo.InvariantCulture), 15, 30)

@@ -24,8 +24,7 @@ Public Class ConfigurationTests
         Dim saved = columns.Select(AddressOf Setting).ToArray()
         Db.Execute("INSERT INTO STORE_TABLE (NAME, ZIPCODE, USERID) VALUES ('cf-store', '00612', 1)")
         Try
-            Dim b As New Browser()
-            b.SignIn("admin", "admin123")
+            Dim b = StoreTests.SignedIn()
             b.Get("live_Configuration.aspx")
             b.Post("btnSubmit", "ddlRadius", "25")
             Assert.Equal("Status: New information updated.", b.Text("lblMessage"))
@@ -81,8 +80,7 @@ Public Class ConfigurationTests
 
     <Fact>
     Public Sub SettingsPagesShowTheirValidationMessagesAndRestoreDefaultsWithoutSaving()
-        Dim b As New Browser()
-        b.SignIn("admin", "admin123")
+        Dim b = StoreTests.SignedIn()
         b.Get("keyword.aspx")
         Assert.Equal(Setting("CUSTOMGO").ToString(), Value(b, "txtGo"))
         b.Post("btnSave", "txtGo", "")

@@ -62,8 +62,7 @@ Public Class LocatorTests
 
     <Fact>
     Public Sub PreviewSearchesByZipWithRadiusCountSortMapLinksByCityAndPagesOn()
-        Dim b As New Browser()
-        b.SignIn("admin", "admin123")
+        Dim b = StoreTests.SignedIn()
         b.Get("preview.aspx")
         b.Post("Preview1$btnZipCode", "Preview1$txtZIPCode", "00601", "Preview1$ddlRecords", "5")
         Assert.Equal(5, Cells(b, "lblIName").Length)

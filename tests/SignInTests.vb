@@ -8,8 +8,7 @@ Public Class SignInTests
         Db.Execute("DELETE FROM STORE_TABLE WHERE NAME LIKE 'si-%'")
         Db.Execute("INSERT INTO STORE_TABLE (NAME, ZIPCODE, HIDDEN, PREFERRED, USERID) VALUES ('si-a', '00601', 1, 1, 1)")
         Try
-            Dim b As New Browser()
-            b.SignIn("admin", "admin123")
+            Dim b = StoreTests.SignedIn()
             Assert.EndsWith("/storelocatoradmin.aspx", b.Url.AbsolutePath)
             Assert.Equal("admin", b.Text("lblUserName"))
             Dim count = Function(sql As String) Db.Scalar("SELECT COUNT(*) FROM STORE_TABLE WHERE USERID = 1" & sql).ToString()

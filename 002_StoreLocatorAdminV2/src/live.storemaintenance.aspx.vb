@@ -130,14 +130,9 @@ Public Class live_StoreMaintenance
             dgStore.DataSource = dsStore
             ' When CurrentPageIndex is past the last page of the new result, for example after a
             ' narrower search or deleting the only row on the last page, the first page is shown
-            ' again. .NET's DataBind throws there and is retried from page 0; Mono's binds no rows.
+            ' again. It is checked before binding: Mono's DataGrid binds no rows there rather than throwing.
             If dgStore.CurrentPageIndex * dgStore.PageSize >= dsStore.Tables(0).Rows.Count Then dgStore.CurrentPageIndex = 0
-            Try
-                dgStore.DataBind()
-            Catch ex As Exception
-                dgStore.CurrentPageIndex = 0
-                dgStore.DataBind()
-            End Try
+            dgStore.DataBind()
 
             If Not Wellatro.GarreNex.StoreCategories Then
                 dgStore.Columns(2).Visible = False
