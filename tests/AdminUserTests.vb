@@ -87,5 +87,12 @@ Public Class AdminUserTests
         b.Post("btnSubmit", "txtPassword", "new", "txtPasswordAgain", "other")
         Assert.Equal("Status: Please re-enter your new password.", b.Text("lblMessage"))
         Assert.Equal("pw", Db.Scalar("SELECT USERPASSWORD FROM USER_TABLE WHERE USERNAME = 'au-x'"))
+
+        ' A visitor who has not signed in changes no one's password.
+        Dim visitor As New Browser()
+        visitor.Get(b.Url.PathAndQuery.TrimStart("/"c))
+        visitor.Post("btnSubmit", "txtPassword", "new", "txtPasswordAgain", "new")
+        Assert.Equal("Status: Failed to change password. Please try again.", visitor.Text("lblMessage"))
+        Assert.Equal("pw", Db.Scalar("SELECT USERPASSWORD FROM USER_TABLE WHERE USERNAME = 'au-x'"))
     End Sub
 End Class

@@ -59,6 +59,36 @@ Public Class ComponentTests
         Assert.Equal("aguada,boston", Names(Component.GetStoreLocator("00601", 2, 0, "", User)))
         Assert.Equal("boston", Names(Component.GetStoreLocator("00601", 0, 0, "'outlet'", User)))
         Assert.Equal("", Component.GetStoreLocator("", 0, 0, "", User))
+
+        ' A six-character postal code stored without its space, and with blanks around it, is found at its distance.
+        AddStore("ottawa", " K1A0B1 ")
+        Assert.Contains("ottawa@0", Rows(Component.GetStoreLocator("K1A 0B1", 0, 0, "", User)))
+    End Sub
+
+    ''' <summary>xml mode, in an application domain of its own with that configuration: the stores come from the file
+    ''' that the Access store setting names, and their coordinates from the Access ZIP code database.</summary>
+    <Fact>
+    Public Sub XmlModeSearchesTheStoreFileWithTheZipCodeDatabase()
+        Dim dir = AppDomain.CurrentDomain.BaseDirectory
+        IO.File.WriteAllText(IO.Path.Combine(dir, "ct-stores.xml"), "<STORELOCATOR><STORE><NAME>ct-boston</NAME><ZIPCODE>02108</ZIPCODE><PREFERRED>0</PREFERRED></STORE>" &
+                             "<STORE><NAME>ct-ny</NAME><ZIPCODE>10001</ZIPCODE><PREFERRED>0</PREFERRED></STORE></STORELOCATOR>")
+        IO.File.WriteAllText(IO.Path.Combine(dir, "ct-xml.config"), "<configuration><appSettings><add key=""StrConnType"" value=""xml"" />" &
+                             "<add key=""StrConnStoreLocatorAccess"" value=""/ct-stores.xml"" /><add key=""strConnEvtaDorAccess"" value=""" & Db.Connection() & """ /></appSettings></configuration>")
+        Dim domain = AppDomain.CreateDomain("xml", Nothing, New AppDomainSetup With {.ApplicationBase = dir, .ConfigurationFile = IO.Path.Combine(dir, "ct-xml.config")})
+        Try
+            domain.DoCallBack(AddressOf SearchNear10001)
+            Dim listed = Rows(CStr(domain.GetData("stores")))
+            Assert.Equal("ny@0", listed(0))
+            Assert.StartsWith("boston@1", listed(1))
+            Assert.InRange(Double.Parse(CStr(domain.GetData("distance")), Globalization.CultureInfo.InvariantCulture), 180, 200)
+        Finally
+            AppDomain.Unload(domain)
+        End Try
+    End Sub
+
+    Private Shared Sub SearchNear10001()
+        AppDomain.CurrentDomain.SetData("stores", Component.GetStoreLocator("10001"))
+        AppDomain.CurrentDomain.SetData("distance", Component.DistanceBetweenZipCode("10001", "02108"))
     End Sub
 
     <Fact>
@@ -85,6 +115,7 @@ Public Class ComponentTests
     Public Sub StateAndCitySearchMatchesSubstringsAndCutsByNumber()
         AddStore("ny", "10001", city:="New York", state:="NY")
         AddStore("boston", "02108", city:="Boston", state:="MA")
+        AddStore("hidden", "10001", hidden:=1, city:="New York", state:="NY")
         Assert.Equal("ny", Names(Component.GetStoreLocator("", "york", 0, "", User)))
         Assert.Equal("boston", Names(Component.GetStoreLocator("M", "", 0, "", User)))
         Assert.Single(Rows(Component.GetStoreLocator("", "o", 1, "", User)))
@@ -98,6 +129,7 @@ Public Class ComponentTests
             Db.Execute("UPDATE CONFIGURATION_TABLE SET MEASUREMENT = 'Miles'")
             Dim miles = Double.Parse(Component.DistanceBetweenZipCode("10001", "02108"))
             Assert.InRange(miles, 180, 200)
+            Assert.Equal(miles, Double.Parse(Component.DistanceBetweenZipCode(" 10001", "02108 ")))
             Db.Execute("UPDATE CONFIGURATION_TABLE SET MEASUREMENT = 'kilometers'")
             Assert.InRange(Double.Parse(Component.DistanceBetweenZipCode("10001", "02108")), miles * 1.6, miles * 1.62)
         Finally

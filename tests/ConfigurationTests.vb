@@ -20,14 +20,18 @@ Public Class ConfigurationTests
 
     <Fact>
     Public Sub SavedRadiusUnitCaptionAndMessageShowOnTheLocatorThePreviewAndTheSnippet()
-        Dim columns = {"DEFAULTRADIUS", "CUSTOMMILES", "CUSTOMGO", "MSGZIPCODEEMPTY"}
+        Dim columns = {"DEFAULTRADIUS", "CUSTOMMILES", "CUSTOMGO", "MSGZIPCODEEMPTY", "CUSTOMDISTANCERANGE"}
         Dim saved = columns.Select(AddressOf Setting).ToArray()
         Db.Execute("INSERT INTO STORE_TABLE (NAME, ZIPCODE, USERID) VALUES ('cf-store', '00612', 1)")
         Try
             Dim b = StoreTests.SignedIn()
+            ' An empty custom range of distances offers the fixed one.
+            Db.Execute("UPDATE CONFIGURATION_TABLE SET CUSTOMDISTANCERANGE = '' WHERE USERID = 1")
             b.Get("live_Configuration.aspx")
             b.Post("btnSubmit", "ddlRadius", "25")
             Assert.Equal("Status: New information updated.", b.Text("lblMessage"))
+            Db.Execute("UPDATE CONFIGURATION_TABLE SET CUSTOMDISTANCERANGE = ? WHERE USERID = 1", saved(4))
+            b = StoreTests.SignedIn()
             b.Get("keyword.aspx")
             b.Post("btnSave", "txtMiles", "cf-miles", "txtGo", "cf-go", "txtMsgZIPCodeEmpty", "cf: no ZIP")
             Assert.Equal("Status: Custom keyword updated.", b.Text("lblMessage"))
@@ -80,10 +84,16 @@ Public Class ConfigurationTests
 
     <Fact>
     Public Sub SettingsPagesShowTheirValidationMessagesAndRestoreDefaultsWithoutSaving()
-        Dim b = StoreTests.SignedIn()
+        ' A session that has not signed in reads the labels from the database.
+        Dim b As New Browser()
+        b.Get("keyword.aspx")
+        Assert.Equal(Setting("CUSTOMGO").ToString(), Value(b, "txtGo"))
+        b = StoreTests.SignedIn()
         b.Get("keyword.aspx")
         Assert.Equal(Setting("CUSTOMGO").ToString(), Value(b, "txtGo"))
         b.Post("btnSave", "txtGo", "")
+        Assert.Equal("Please fill in all the fields.", b.Text("lblMessage"))
+        b.Post("btnSave", "txtGo", "Go", "txtDistanceRange", " " & vbCrLf & " ")
         Assert.Equal("Please fill in all the fields.", b.Text("lblMessage"))
         b.Post("btnSave", "txtGo", "Go", "txtDistanceRange", "5,10")
         Assert.Equal("Please fill in Range of distances as numeric.", b.Text("lblMessage"))

@@ -51,6 +51,7 @@ Public Class HostedTests
             b.SignIn(email, "pw1")
             Assert.EndsWith("/activate.aspx", b.Url.AbsolutePath)
             Dim link = Regex.Match(Mail.Log(), "activate\.aspx\?email=" & Regex.Escape(email) & "&key=[^\s']+").Value
+            Assert.Matches(Regex.Escape(email) & "'?\s+b?'?Your password: \*+'", Mail.Log())
             b.Get(link)
             Assert.StartsWith("Status: Congratulations! This account has been activated.", b.Text("lblMessage"))
 

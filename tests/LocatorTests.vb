@@ -61,6 +61,32 @@ Public Class LocatorTests
     End Sub
 
     <Fact>
+    Public Sub UserIdThatIsNoNumberIsReportedAsText()
+        Dim quoted = "&quot;1&lt;2&quot;"
+        Dim v As New Browser()
+        v.Get("locator.aspx?zip=00601&uid=1&range=1%3C2")
+        Assert.Contains("BindQueryString-Conversion from string " & quoted, v.Html)
+        v.Get("locator.aspx?uid=1%3C2")
+        v.Post("Locator1$btnZipCode", "Locator1$txtZIPCode", "00601")
+        Assert.Contains("BindStoreLocator-Conversion from string " & quoted, v.Html)
+        v.Post("", "__EVENTTARGET", "Locator1$hplAdvance")
+        v.Post("Locator1$btnCity", "Locator1$txtCity", "djunt")
+        Assert.Contains("BindStoreLocatorAdvanced-Conversion from string " & quoted, v.Html)
+        Assert.DoesNotContain("""1<2""", v.Html)
+
+        v.Get("preview.aspx?zip=00601&uid=1&record=1%3C2")
+        Assert.Contains("BindQueryString-Conversion from string " & quoted, v.Html)
+        Assert.DoesNotContain("""1<2""", v.Html)
+    End Sub
+
+    <Fact>
+    Public Sub PreviewWithoutSignInSearchesTheCityOfItsAddress()
+        Dim v As New Browser()
+        v.Get("preview.aspx?city=djunt&uid=1")
+        Assert.Equal({"lt-b"}, Rows(v))
+    End Sub
+
+    <Fact>
     Public Sub PreviewSearchesByZipWithRadiusCountSortMapLinksByCityAndPagesOn()
         Dim b = StoreTests.SignedIn()
         b.Get("preview.aspx")

@@ -61,6 +61,22 @@ Public Class StoreTests
     End Sub
 
     <Fact>
+    Public Sub StoreListWithoutAConfigurationRowKeepsTheGridsOwnLook()
+        Db.Execute("INSERT INTO STORE_TABLE (NAME, ZIPCODE, USERID) VALUES ('st-plain', '00601', 1)")
+        Db.Execute("CREATE TABLE st_configuration AS SELECT * FROM CONFIGURATION_TABLE")
+        Try
+            Db.Execute("DELETE FROM CONFIGURATION_TABLE")
+            Dim b As New Browser()
+            b.Get("storemaintenance.aspx")
+            Assert.Equal("st-plain", Listed(b))
+            Assert.DoesNotContain("Item_Bound-", b.Html)
+        Finally
+            Db.Execute("INSERT INTO CONFIGURATION_TABLE SELECT * FROM st_configuration")
+            Db.Execute("DROP TABLE st_configuration")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub StoreFormShowsWhyItDidNotSave()
         Dim b = SignedIn()
         b.Get("storeupdate.aspx")
@@ -163,6 +179,17 @@ Public Class StoreTests
             Assert.Equal("Status: Upload completed.", b.Text("lblMessage"))
             Assert.Equal(codes.Count, CInt(Db.Scalar("SELECT COUNT(*) FROM EVTADORPREMIUM")))
             Assert.Equal("0", distance())
+
+            ' A file that cannot be saved leaves the ZIP codes as they were.
+            Dim import = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "002_StoreLocatorAdminV2", "src", "import")
+            IO.Directory.Move(import, import & ".off")
+            Try
+                b.Upload("btnUpload", "txtFileName", "zip.csv", file)
+            Finally
+                IO.Directory.Move(import & ".off", import)
+            End Try
+            Assert.Equal("", b.Text("lblMessage"))
+            Assert.Equal(codes.Count, CInt(Db.Scalar("SELECT COUNT(*) FROM EVTADORPREMIUM")))
         Finally
             Db.Execute("DELETE FROM EVTADORPREMIUM")
             For Each c In codes

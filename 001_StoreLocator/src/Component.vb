@@ -85,13 +85,16 @@ Public NotInheritable Class Component
             'get all zipcode in the database
             If strConnType.ToLower = "mysql" Then
                 Dim objConn As New OdbcConnection(strConnMySql)
-                objConn.Open()
-                Dim objODBC As New OdbcDataAdapter(strSQL, objConn)
-                For Each objValue As Object In arrValues
-                    objODBC.SelectCommand.Parameters.AddWithValue("?", objValue)
-                Next
-                objODBC.Fill(ds, "STORE")
-                objConn.Close()
+                Try
+                    objConn.Open()
+                    Dim objODBC As New OdbcDataAdapter(strSQL, objConn)
+                    For Each objValue As Object In arrValues
+                        objODBC.SelectCommand.Parameters.AddWithValue("?", objValue)
+                    Next
+                    objODBC.Fill(ds, "STORE")
+                Finally
+                    objConn.Close()
+                End Try
 
             ElseIf (strConnType.ToLower = "access") Then
                 ' For Access and SQL Server the category values collected in arrValues are bound
@@ -138,7 +141,9 @@ Public NotInheritable Class Component
                 ' share one code.
                 strSQL &= " GROUP BY ZIP_CODE, LATITUDE, LONGITUDE "
 
-                If strConnType.ToLower = "access" Then
+                ' xml mode takes its coordinates from the Access ZIP code database, as its store file
+                ' path comes from the Access store setting.
+                If strConnType.ToLower = "access" Or strConnType.ToLower = "xml" Then
                     dsZipCode = ExecuteDataSet(strSQL, strConnAccessZip, arrZipValues)
                 ElseIf (strConnType.ToLower = "mssql") Then
                     dsZipCode = ExecuteDataSet(strSQL, strConnMsSqlZip, arrZipValues)
@@ -160,7 +165,7 @@ Public NotInheritable Class Component
                 If (Not fLatCust = 0) And (Not fLonCust = 0) Then
 
                     For iRow = 0 To ds.Tables(0).Rows.Count - 1
-                        Dim rowFound() As DataRow = dsZipCode.Tables(0).Select("ZIP_CODE ='" & Convert.ToString(ds.Tables(0).Rows(iRow)("ZIPCODE")).Replace("'", "''") & "'")
+                        Dim rowFound() As DataRow = dsZipCode.Tables(0).Select("ZIP_CODE ='" & Format(Convert.ToString(ds.Tables(0).Rows(iRow)("ZIPCODE"))).Replace("'", "''") & "'")
                         If rowFound.Length > 0 Then
                             If rowFound(0)("LATITUDE") <> 0 And rowFound(0)("LONGITUDE") <> 0 Then
                                 fLatDistance = rowFound(0)("LATITUDE")
@@ -329,8 +334,9 @@ Public NotInheritable Class Component
             ' through LIKE with wildcards on both sides.
             If strState = "" And strCity = "" Then Exit Try
 
+            ' As in the ZIP code search, only stores with HIDDEN = 0 are read.
             strSQL = "SELECT * FROM STORE_TABLE"
-            strSQL &= " WHERE 1 = 1 "
+            strSQL &= " WHERE HIDDEN = 0 "
 
             If strState <> "" Then
                 strSQL &= " AND STATE LIKE " & AddParameter(arrValues, "%" & strState & "%")
@@ -500,7 +506,7 @@ Public NotInheritable Class Component
 
                 strSQL &= " WHERE ZIP_CODE IN (" & strSQLWhere & ")"
 
-                If strConnType.ToLower = "access" Then
+                If strConnType.ToLower = "access" Or strConnType.ToLower = "xml" Then
                     ds = ExecuteDataSet(strSQL.ToString(CultureInfo.CurrentCulture), strConnAccessZip, arrValues)
                 ElseIf strConnType.ToLower = "mssql" Then
                     ds = ExecuteDataSet(strSQL.ToString(CultureInfo.CurrentCulture), strConnMsSqlZip, arrValues)
@@ -516,11 +522,11 @@ Public NotInheritable Class Component
                 ' row is returned and the result is Not Found.
                 If ds.Tables(0).Rows.Count > 1 Then
                     For i = 0 To ds.Tables(0).Rows.Count - 1
-                        If ds.Tables(0).Rows(i)("ZIP_CODE") = zipCode1 Then
+                        If ds.Tables(0).Rows(i)("ZIP_CODE") = zipCode1.Trim.ToUpper Then
                             lat1 = ds.Tables(0).Rows(i)("LATITUDE")
                             lon1 = ds.Tables(0).Rows(i)("LONGITUDE")
                         End If
-                        If ds.Tables(0).Rows(i)("ZIP_CODE") = zipCode2 Then
+                        If ds.Tables(0).Rows(i)("ZIP_CODE") = zipCode2.Trim.ToUpper Then
                             lat2 = ds.Tables(0).Rows(i)("LATITUDE")
                             lon2 = ds.Tables(0).Rows(i)("LONGITUDE")
                         End If
@@ -564,8 +570,8 @@ Public NotInheritable Class Component
         Dim ds As New DataSet
 
         ' Access and MySQL both go through ODBC, which binds parameters by position. The ? name
-        ' given to AddWithValue is not used for matching.
-        If strConnType.ToLower = "access" Or strConnType.ToLower = "mysql" Then
+        ' given to AddWithValue is not used for matching. xml mode reads its ZIP codes from Access.
+        If strConnType.ToLower = "access" Or strConnType.ToLower = "mysql" Or strConnType.ToLower = "xml" Then
             Dim cnn As OdbcConnection
             Dim cmd As OdbcDataAdapter
             Try

@@ -38,7 +38,7 @@ Public Class DatabaseUpload
 
     End Sub
 
-    Private Sub UploadToServer()
+    Private Function UploadToServer() As Boolean
         Dim strFilePath As String = txtFileName.PostedFile.FileName
         Dim strFileName As String = Path.GetFileName(strFilePath)
 
@@ -46,13 +46,15 @@ Public Class DatabaseUpload
             ' Naming the file by session ID keeps concurrent sessions from overwriting each
             ' other's uploads; AddFiles rebuilds the same name to find it.
             txtFileName.PostedFile.SaveAs(strImportPath & Session.SessionID & ".csv")
+            Return True
         Catch exp As Exception
             Response.Write("UploadToServer-" & exp.Message)
+            Return False
         Finally
             strFilePath = Nothing
             strFileName = Nothing
         End Try
-    End Sub
+    End Function
 
     Private Sub AddFiles()
         Dim objEvtaDor As New StoreLocatorAdminV2.Wellatro.Lookup.EvtaDor
@@ -79,6 +81,7 @@ Public Class DatabaseUpload
 
         Catch exp As Exception
             Response.Write("DatabaseUpload-" & exp.Message & vbNewLine & "Row " & i & " incorrect.")
+            File.Delete(strImportPath & Session.SessionID & ".csv")
         Finally
             objEvtaDor = Nothing
             count = 0
@@ -90,8 +93,8 @@ Public Class DatabaseUpload
 
     Private Sub btnUpload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUpload.Click
         lblMessage.Text = ""
-        UploadToServer()
-        ' Must run after UploadToServer, which saves the file this step imports.
-        AddFiles()
+        ' Must run after UploadToServer, which saves the file this step imports; the old rows stay
+        ' when the file could not be saved.
+        If UploadToServer() Then AddFiles()
     End Sub
 End Class

@@ -9,7 +9,7 @@ Public Class LiveUserMaintenance
     Inherits System.Web.UI.Page
     Private GarreNex As GarreNex = New GarreNex
     Private Shared strConnType As String = ConfigurationManager.AppSettings("StrConnType")
-    Private Shared dsConfiguration As DataSet = New DataSet
+    Private dsConfiguration As DataSet = New DataSet
 
 #Region " Web Form Designer Generated Code "
 
@@ -27,9 +27,10 @@ Public Class LiveUserMaintenance
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' Each request reads its own configuration, which Item_Bound uses on postbacks too.
+        BindSetting()
         If Page.IsPostBack = False Then
 
-            BindSetting()
             BindUser()
             BindIsActive()
 
@@ -94,7 +95,8 @@ Public Class LiveUserMaintenance
                 End If
                 dsTmp.Tables(0).DefaultView.RowFilter = ""
                 dsTmp.WriteXml(System.AppDomain.CurrentDomain.BaseDirectory() & "StoreLocatorAdmin\XML\XMLStore.xml")
-            Catch
+            Catch ex As Exception
+                Response.Write("DelXML-" & ex.Message)
                 CreateXML()
             Finally
                 dsTmp.Dispose()

@@ -22,7 +22,7 @@ Public Class PreviewAdmin
 
 #End Region
 
-    Private Shared dsConfiguration As New DataSet
+    Private dsConfiguration As New DataSet
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
         If Page.IsPostBack = False Then
@@ -92,6 +92,8 @@ Public Class PreviewAdmin
             End If
 
             txtZIPCode.Text = strZIP
+            txtCity.Text = strCity
+            txtState.Text = strState
             If Not intRange = -2 Then
                 If Not intRange = -1 Then
                     If Not intRange > ddlMiles.Items.Count - 1 Then
@@ -133,7 +135,7 @@ Public Class PreviewAdmin
                 BindStoreLocatorAdvance()
             End If
         Catch ex As Exception
-            Response.Write("BindQueryString-" & ex.Message)
+            Response.Write("BindQueryString-" & HttpUtility.HtmlEncode(ex.Message))
         Finally
             strZIP = Nothing
             intRange = Nothing
@@ -229,6 +231,8 @@ Public Class PreviewAdmin
             End If
 
             dsConfiguration = CType(Session("Configuration"), DataSet)
+            ' Without a signed-in session's copy, the configuration is read for the user found above.
+            If dsConfiguration Is Nothing Then dsConfiguration = CType(GarreNex.getConfiguration(objConfig), DataSet)
 
             If dsConfiguration.Tables(0).Rows.Count > 0 Then
                 dgStoreLocator.PageSize = CInt(GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("FRONTENDMAXRECORD"), False))
@@ -284,7 +288,7 @@ Public Class PreviewAdmin
             If strType = "System.Data.Odbc.OdbcException" Then
                 Response.Write("<font color=""red"">Status: Unable to connect to the database. The database path might be incorrect. Please configure the database path at web.config.</font>")
             Else
-                Response.Write("<font color=""red"">Unexpected Error:" & ex.Message & "</font>")
+                Response.Write("<font color=""red"">Unexpected Error:" & HttpUtility.HtmlEncode(ex.Message) & "</font>")
             End If
         Finally
             objConfig = Nothing
@@ -524,7 +528,7 @@ Public Class PreviewAdmin
             strXML = StoreLocator.Component.GetStoreLocator(txtZIPCode.Text.Trim, intRecordLimit, intMiles, strCategories, intUserID)
             XMLReader(strXML)
         Catch ex As Exception
-            Response.Write(ex.Message)
+            Response.Write(HttpUtility.HtmlEncode(ex.Message))
         Finally
             intRecordLimit = Nothing
             intMiles = Nothing
@@ -566,7 +570,7 @@ Public Class PreviewAdmin
             strXML = StoreLocator.Component.GetStoreLocator(txtState.Text.Trim, txtCity.Text.Trim, intRecordLimit, strCategories, intUserID)
             XMLReader(strXML)
         Catch ex As Exception
-            Response.Write(ex.Message)
+            Response.Write(HttpUtility.HtmlEncode(ex.Message))
         Finally
             intRecordLimit = Nothing
             strXML = Nothing
@@ -779,7 +783,7 @@ Public Class PreviewAdmin
                 ElseIf CDbl(GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("ACTIVE"), False)) = 2 Then
                     hplIViewMap.NavigateUrl = "http://" & GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("MAPQUEST"), True) & "?formtype=address&country=" & HttpUtility.UrlEncode(lblICountry.Text) & "&address=" & HttpUtility.UrlEncode(lblIAddress1.Text & " " & lblIAddress2.Text) & "&city=" & HttpUtility.UrlEncode(lblICity.Text) & "&state=" & HttpUtility.UrlEncode(lblIState.Text) & "&zipcode=" & HttpUtility.UrlEncode(lblIZipCode.Text)
                 Else
-                    hplIViewMap.NavigateUrl = "http://" & GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("YAHOOMAP"), True) & "?addr=" & HttpUtility.UrlEncode(lblIAddress1.Text + " " & HttpUtility.UrlEncode(lblIAddress2.Text)) & "&csz=" & HttpUtility.UrlEncode(lblIZipCode.Text) & "&country=" & HttpUtility.UrlEncode(lblICountry.Text)
+                    hplIViewMap.NavigateUrl = "http://" & GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("YAHOOMAP"), True) & "?addr=" & HttpUtility.UrlEncode(lblIAddress1.Text + " " & lblIAddress2.Text) & "&csz=" & HttpUtility.UrlEncode(lblIZipCode.Text) & "&country=" & HttpUtility.UrlEncode(lblICountry.Text)
                 End If
 
                 If lblIName.Text = "" Or GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("ENABLENAME"), False) = 0 Then
@@ -928,6 +932,7 @@ Public Class PreviewAdmin
         End If
         dsConfiguration = Nothing
         GarreNex = Nothing
+        MyBase.Dispose()
     End Sub
 
     Private Function PreferredColor(ByVal strColor As String) As String

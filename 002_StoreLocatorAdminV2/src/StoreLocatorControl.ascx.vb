@@ -4,7 +4,7 @@ Public Class StoreLocatorControl
     Inherits System.Web.UI.UserControl
 
     Dim GarreNex As New Wellatro.GarreNex
-    Private Shared dsConfiguration As New Data.DataSet
+    Private dsConfiguration As New Data.DataSet
     Private Shared Evaluation As Boolean = False
     Dim intCount As Integer = 0
 
@@ -155,7 +155,7 @@ Public Class StoreLocatorControl
             End If
         Catch ex As Exception
             intCount += 1
-            Response.Write("<center><span class=""fontredsmall"">Note " & intCount & ": BindQueryString-" & ex.Message & "</font></center><br>")
+            Response.Write("<center><span class=""fontredsmall"">Note " & intCount & ": BindQueryString-" & System.Web.HttpUtility.HtmlEncode(ex.Message) & "</font></center><br>")
         Finally
             strZIPCode = Nothing
             intRange = Nothing
@@ -549,7 +549,7 @@ Public Class StoreLocatorControl
             XMLReader(strXML)
         Catch ex As Exception
             intCount += 1
-            Response.Write("<center><span class=""fontredsmall"">Note " & intCount & ": BindStoreLocator-" & ex.Message & "</font></center><br>")
+            Response.Write("<center><span class=""fontredsmall"">Note " & intCount & ": BindStoreLocator-" & System.Web.HttpUtility.HtmlEncode(ex.Message) & "</font></center><br>")
         Finally
             intRecord = Nothing
             intMiles = Nothing
@@ -597,7 +597,7 @@ Public Class StoreLocatorControl
             XMLReader(strXML)
         Catch ex As Exception
             intCount += 1
-            Response.Write("<center><span class=""fontredsmall"">Note " & intCount & ": BindStoreLocatorAdvanced-" & ex.Message & "</font></center><br>")
+            Response.Write("<center><span class=""fontredsmall"">Note " & intCount & ": BindStoreLocatorAdvanced-" & System.Web.HttpUtility.HtmlEncode(ex.Message) & "</font></center><br>")
         Finally
             intRecord = Nothing
             strXML = Nothing

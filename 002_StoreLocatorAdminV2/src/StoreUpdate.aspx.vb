@@ -391,6 +391,8 @@ Partial Class live_StoreUpdate
             Return ds.Tables("AUTORUNNING").Rows(0).Item("STOREID")
         Catch ex As Exception
             Response.Write("getID-" & ex.Message)
+            ' Without a new ID the store is not saved.
+            Throw
         Finally
             ds.Dispose()
         End Try
@@ -412,8 +414,12 @@ Partial Class live_StoreUpdate
         dt.Columns.Add(dcNAME)
         Dim dcAD As New DataColumn
         dcAD.DataType = System.Type.GetType("System.String")
-        dcAD.ColumnName = "ADDRESS"
+        dcAD.ColumnName = "ADDRESS1"
         dt.Columns.Add(dcAD)
+        Dim dcAD2 As New DataColumn
+        dcAD2.DataType = System.Type.GetType("System.String")
+        dcAD2.ColumnName = "ADDRESS2"
+        dt.Columns.Add(dcAD2)
         Dim dcCI As New DataColumn
         dcCI.DataType = System.Type.GetType("System.String")
         dcCI.ColumnName = "CITY"

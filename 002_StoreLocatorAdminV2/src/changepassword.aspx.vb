@@ -73,7 +73,8 @@ Public Class live_changepassword
             Else
                 User.UserPassword = txtPassword.Text
                 User.UserID = Request.QueryString("id")
-                result = GarreNex.updateUserPassword(User)
+                ' Only a signed-in administrator changes an administrator's password.
+                If Session("UserID") IsNot Nothing Then result = GarreNex.updateUserPassword(User)
             End If
 
             If result = 1 Then

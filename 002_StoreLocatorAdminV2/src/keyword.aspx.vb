@@ -53,6 +53,8 @@ Public Class keyword
 
         Try
             config.UserID = CType(Session.Item("UserID"), Integer)
+            ' A session that has not cached the configuration yet, or has expired, reads it first.
+            If Session.Item("Configuration") Is Nothing Then BindConfiguration()
             ds = CType(Session.Item("Configuration"), DataSet)
 
             If ds.Tables(0).Rows.Count > 0 Then
@@ -113,7 +115,7 @@ Public Class keyword
             ' renders.
             Response.Write("BindKeyword-" & ex.Message)
         Finally
-            ds.Dispose()
+            If ds IsNot Nothing Then ds.Dispose()
             config = Nothing
             strDistanceRange = Nothing
             strMaxRecordRange = Nothing
@@ -210,7 +212,7 @@ Public Class keyword
             If txtEmail.Text = "" Then
                 GoTo empty_field
             End If
-            If txtDistanceRange.Text = "" Then
+            If txtDistanceRange.Text.Trim() = "" Then
                 GoTo empty_field
             End If
 
@@ -258,7 +260,7 @@ Public Class keyword
                 txtDistanceRange.Text = strRangeDistance
             End If
 
-            If txtMaxRecordRange.Text = "" Then
+            If txtMaxRecordRange.Text.Trim() = "" Then
                 GoTo empty_field
             End If
 

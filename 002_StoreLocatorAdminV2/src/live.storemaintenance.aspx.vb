@@ -7,16 +7,15 @@ Public Class live_StoreMaintenance
     Inherits System.Web.UI.Page
 
     ''' <summary>
-    ''' Both Shared fields belong to the type, not to the request, so every page instance in the
-    ''' application uses them. strConnType is read once and lowercased, so "XML" or "Xml" in the
+    ''' The Shared field belongs to the type, not to the request, so every page instance in the
+    ''' application uses it. strConnType is read once and lowercased, so "XML" or "Xml" in the
     ''' setting still selects the file mode.
     ''' </summary>
     Shared strConnType As String = ConfigurationManager.AppSettings("StrConnType").ToLower
     ''' <summary>
-    ''' Each request's BindSetting replaces this; Item_Bound reads row 0 of whatever it last
-    ''' held.
+    ''' Each request's BindSetting fills this page's own copy; Item_Bound reads its row 0.
     ''' </summary>
-    Shared dsConfiguration As New DataSet
+    Private dsConfiguration As New DataSet
     Private GarreNex As New Wellatro.GarreNex
 
 #Region " Web Form Designer Generated Code "
@@ -154,6 +153,11 @@ Public Class live_StoreMaintenance
     ''' </summary>
     Public Sub Item_Bound(ByVal sender As Object, ByVal e As DataGridItemEventArgs)
         Try
+            ' Without a configuration row the grid keeps its own colours and columns.
+            If dsConfiguration.Tables(0).Rows.Count = 0 Then
+                dgStore.Columns(1).Visible = False
+                Exit Sub
+            End If
             If e.Item.ItemType = ListItemType.Header Then
                 If GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("HEADERCOLOR"), True) <> "" Then
                     e.Item.BackColor = System.Drawing.ColorTranslator.FromHtml(GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("HEADERCOLOR"), True))
@@ -329,7 +333,8 @@ Public Class live_StoreMaintenance
             End If
             dsXml.Tables(0).DefaultView.RowFilter() = ""
             dsXml.WriteXml(AppDomain.CurrentDomain.BaseDirectory & "StoreLocatorAdmin\XML\XMLStore.xml")
-        Catch
+        Catch ex As Exception
+            Response.Write("DelXML-" & ex.Message)
             CreateXML()
         Finally
             dsXml.Dispose()

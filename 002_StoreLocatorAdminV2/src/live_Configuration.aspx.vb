@@ -427,8 +427,8 @@ Partial Class live_Configuration
 
                         ' Each entry is used as both text and value, untrimmed. "5,10,25" adds 5,
                         ' 10 and 25 after the fixed entries. "5, 10" adds " 10", which a stored
-                        ' DEFAULTRADIUS of "10" does not match. An empty range adds no items to
-                        ' the list at all.
+                        ' DEFAULTRADIUS of "10" does not match. An empty range gives the fixed list
+                        ' of BindRadius.
                         Dim strSplitDistance() As String = tmp.Split(",")
 
                         Dim i As Integer
@@ -436,6 +436,8 @@ Partial Class live_Configuration
                             ddlRadius.Items.Add(strSplitDistance(i))
                         Next
 
+                    Else
+                        BindRadius()
                     End If
 
                     tmp1 = GarreNex.DBNull(dts.Tables(0).Rows(0).Item("CUSTOMMAXRECORDRANGE"), True)
@@ -459,6 +461,8 @@ Partial Class live_Configuration
                             ddlMaxRecord.Items.Add(strMaxRecord(i))
                         Next
 
+                    Else
+                        BindMaxRecords()
                     End If
                 Else
 
@@ -521,7 +525,7 @@ Partial Class live_Configuration
         If strConnType = "xml" Then
             ' The writer is opened before the Try, so a failure to create the file is not caught
             ' here.
-            Dim myXmlTextWriter As New XmlTextWriter(AppDomain.CurrentDomain.BaseDirectory & "StoreLocatorAdmin\XML\XMLConfig.xml", System.Text.Encoding.ASCII)
+            Dim myXmlTextWriter As New XmlTextWriter(AppDomain.CurrentDomain.BaseDirectory & "StoreLocatorAdmin\XML\XMLConfig.xml", System.Text.Encoding.UTF8)
 
             Try
                 myXmlTextWriter.WriteStartDocument(True)
@@ -562,6 +566,14 @@ Partial Class live_Configuration
                 myXmlTextWriter.WriteStartElement("DEFAULTMAXRECORD")
                 myXmlTextWriter.WriteString(ddlMaxRecord.SelectedItem.Value)
                 myXmlTextWriter.WriteEndElement()
+                myXmlTextWriter.WriteString(vbCrLf)
+                myXmlTextWriter.WriteElementString("MEASUREMENT", ddlMeasurement.SelectedItem.Value)
+                myXmlTextWriter.WriteString(vbCrLf)
+                myXmlTextWriter.WriteElementString("COUNTRYCODE", If(Application("Live") = "True" AndAlso Session("OldDatabase") = False, ddlDefaultCountry.SelectedItem.Value, "N/A"))
+                myXmlTextWriter.WriteString(vbCrLf)
+                myXmlTextWriter.WriteElementString("STOREHEADER", txtStoreHeader.Text)
+                myXmlTextWriter.WriteString(vbCrLf)
+                myXmlTextWriter.WriteElementString("DISTANCEHEADER", txtDistanceHeader.Text)
                 myXmlTextWriter.WriteString(vbCrLf)
                 myXmlTextWriter.WriteEndElement()
                 myXmlTextWriter.WriteString(vbCrLf)
@@ -724,7 +736,7 @@ Partial Class live_Configuration
                 myXmlTextWriter.WriteString(txtMapQuest.Text)
                 myXmlTextWriter.WriteEndElement()
                 myXmlTextWriter.WriteString(vbCrLf)
-                myXmlTextWriter.WriteStartElement("YAHOO")
+                myXmlTextWriter.WriteStartElement("YAHOOMAP")
                 myXmlTextWriter.WriteString(txtYahooMap.Text)
                 myXmlTextWriter.WriteEndElement()
                 myXmlTextWriter.WriteString(vbCrLf)
@@ -791,6 +803,10 @@ Partial Class live_Configuration
                 myXmlTextWriter.WriteString(txtEvenColor.Text)
                 myXmlTextWriter.WriteEndElement()
                 myXmlTextWriter.WriteString(vbCrLf)
+                myXmlTextWriter.WriteElementString("HEADERCOLOR", txtHeaderColor.Text)
+                myXmlTextWriter.WriteString(vbCrLf)
+                myXmlTextWriter.WriteElementString("LOGOLINK", txtLogoLink.Text)
+                myXmlTextWriter.WriteString(vbCrLf)
                 myXmlTextWriter.WriteEndElement()
                 myXmlTextWriter.WriteString(vbCrLf)
 
@@ -802,7 +818,11 @@ Partial Class live_Configuration
                 myXmlTextWriter.Close()
                 myXmlTextWriter = Nothing
                 ' Re-binding runs in Finally, so the form is reloaded from the file even when
-                ' writing failed.
+                ' writing failed. The lists kept from view state are emptied first, as BindSetting
+                ' fills them again.
+                ddlMeasurement.Items.Clear()
+                ddlRadius.Items.Clear()
+                ddlMaxRecord.Items.Clear()
                 BindSetting()
             End Try
         Else

@@ -109,10 +109,12 @@ Partial Class live_import
             sr = File.OpenText(strFullPath)
             Do
                 strRead = sr.ReadLine
-                ' ReadLine returns Nothing at end of file, which compares equal to "". A blank
-                ' line therefore also ends the import, and rows after it are never read.
-                If strRead = "" Then
+                ' ReadLine returns Nothing at end of file. A blank line is counted and skipped.
+                If strRead Is Nothing Then
                     Exit Do
+                ElseIf strRead = "" Then
+                    intNo = intNo + 1
+                    GoTo NextRow
                 End If
                 ' The limit is checked again before every row. Reaching it stops mid-file, and
                 ' stores already added stay added.

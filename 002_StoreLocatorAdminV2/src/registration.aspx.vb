@@ -50,6 +50,9 @@ Partial Class registration
         End If
 
         Call GetWebUser()
+        If Session("WebUserID") Is Nothing Then
+            Exit Sub
+        End If
 
         'Add Configuration
         If AddConfiguration() = False Then
@@ -96,7 +99,7 @@ Partial Class registration
                 objWebUser.Address2 = txtAddress2.Text
                 objWebUser.City = txtCity.Text
                 objWebUser.State = txtState.Text
-                If ddlCountry.SelectedItem.Value <> "" Then objWebUser.Country = ddlCountry.SelectedItem.Value
+                If ddlCountry.SelectedItem IsNot Nothing AndAlso ddlCountry.SelectedItem.Value <> "" Then objWebUser.Country = ddlCountry.SelectedItem.Value
                 objWebUser.TelNo = txtTelNo.Text
                 objWebUser.FaxNo = txtFaxNo.Text
                 objWebUser.CompanyName = txtCompanyName.Text
@@ -236,10 +239,11 @@ Partial Class registration
             NEW_MAIL.Send_To = Session("WebUserEmail")
             NEW_MAIL.Body = CStr(NEW_MAIL.Body).Replace("<LOGINID>", txtEmail.Text)
             NEW_MAIL.Body = CStr(NEW_MAIL.Body).Replace("<NAME>", txtName.Text)
-            NEW_MAIL.Body = CStr(NEW_MAIL.Body).Replace("<PASSWORD>", txtPassword.Text)
+            ' The password the user chose is not sent by mail.
+            NEW_MAIL.Body = CStr(NEW_MAIL.Body).Replace("<PASSWORD>", "********")
             NEW_MAIL.Body = CStr(NEW_MAIL.Body).Replace("<ACTIVATEKEY>", GarreNex.EncryptString128Bit(Session("WebUserID") & Session("WebUserEmail")))
             NEW_MAIL.Body = CStr(NEW_MAIL.Body).Replace("<ACTIVATEKEY1>", System.Web.HttpUtility.UrlEncode(GarreNex.EncryptString128Bit(Session("WebUserID") & Session("WebUserEmail"))))
-            NEW_MAIL.Body = CStr(NEW_MAIL.Body).Replace("<PASSWORD>", txtPassword.Text)
+            NEW_MAIL.Body = CStr(NEW_MAIL.Body).Replace("<PASSWORD>", "********")
             NEW_MAIL.Body = CStr(NEW_MAIL.Body).Replace("<EMAIL>", System.Web.HttpUtility.UrlDecode(Session("WebUserEmail")))
 
             SendMail = GarreNex.SendMail(NEW_MAIL)

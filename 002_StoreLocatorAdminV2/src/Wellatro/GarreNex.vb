@@ -754,6 +754,24 @@ Namespace Wellatro
                     intRecordAffected = Nothing
                     oConn = Nothing
                 End Try
+            ElseIf strConnType.ToLower = "mssql" Then
+                Dim oCon As SqlConnection = Nothing
+                Dim oCmd As SqlCommand = Nothing
+                Dim intRecordAffected As Integer
+                Try
+                    oCon = New SqlConnection(strConnMsSql)
+                    oCon.Open()
+                    oCmd = New SqlCommand(strSQL, oCon)
+                    intRecordAffected = oCmd.ExecuteNonQuery
+                    oCon.Close()
+                    Return intRecordAffected
+                Catch oExc
+                    Throw
+                Finally
+                    oCmd = Nothing
+                    oCon = Nothing
+                    intRecordAffected = Nothing
+                End Try
             End If
 
 
@@ -1298,6 +1316,8 @@ Namespace Wellatro
         End Function
 
         Public Function SqlQuote(ByVal strParam As String) As Object
+            ' Only MySQL reads a backslash as an escape in a string literal.
+            If strConnType.ToLower <> "mysql" Then Return "'" & strParam.Replace("'", "''") & "'"
             Return "'" & strParam.Replace("'", "''").Replace("\", "\\") & "'"
         End Function
 
@@ -1341,6 +1361,7 @@ Namespace Wellatro
             Catch
                 Return False
             Finally
+                oMsg.Dispose()
                 oMsg = Nothing
                 oClient = Nothing
                 strSMTPServerName = Nothing
@@ -1939,7 +1960,11 @@ Namespace Wellatro
                     oCmd = New OdbcCommand(strSQL, oConn)
                     intRecordAffected = oCmd.ExecuteNonQuery
                     oConn.Close()
+                    Return intRecordAffected
                 Catch oExc
+                    Throw
+                Finally
+                    If oConn IsNot Nothing Then oConn.Close()
                     oConn = Nothing
                     oCmd = Nothing
                     intRecordAffected = Nothing
@@ -2216,11 +2241,10 @@ Namespace Wellatro
             Dim post As System.IO.Stream = req.GetRequestStream()
             post.Write(postArray, 0, postArray.Length)
 
-            Dim Response As HttpWebResponse = req.GetResponse
-
-            Dim responseContent As New StreamReader(Response.GetResponseStream)
-            post.Close()
-            Return responseContent.ReadToEnd
+            Using Response As HttpWebResponse = req.GetResponse, responseContent As New StreamReader(Response.GetResponseStream)
+                post.Close()
+                Return responseContent.ReadToEnd
+            End Using
         End Function
 
         Private Function httpGET(ByVal URL As String, ByVal cookies As CookieContainer) As Object
@@ -2228,9 +2252,9 @@ Namespace Wellatro
 
             req.Method = "GET"
             req.CookieContainer = cookies
-            Dim Response As HttpWebResponse = req.GetResponse
-            Dim responseContent As New StreamReader(Response.GetResponseStream)
-            Return responseContent.ReadToEnd
+            Using Response As HttpWebResponse = req.GetResponse, responseContent As New StreamReader(Response.GetResponseStream)
+                Return responseContent.ReadToEnd
+            End Using
         End Function
 #End Region
 
