@@ -61,7 +61,7 @@ Public Class LocatorTests
     End Sub
 
     <Fact>
-    Public Sub UserIdThatIsNoNumberIsReportedAsText()
+    Public Sub NonNumericUserIdRangeOrCountIsReportedAsText()
         Dim quoted = "&quot;1&lt;2&quot;"
         Dim v As New Browser()
         v.Get("locator.aspx?zip=00601&uid=1&range=1%3C2")
