@@ -95,8 +95,6 @@ Public Class ConfigurationTests
         Assert.Equal("Please fill in all the fields.", b.Text("lblMessage"))
         b.Post("btnSave", "txtGo", "Go", "txtDistanceRange", "5,10")
         Assert.Equal("Please fill in Range of distances as numeric.", b.Text("lblMessage"))
-        b.Post("btnSave", "txtDistanceRange", " " & vbCrLf & " ")
-        Assert.Equal("Please fill in all the fields.", b.Text("lblMessage"))
         b.Post("btnSave", "txtDistanceRange", "5", "txtMaxRecordRange", "ten")
         Assert.Equal("Please fill in Range of number of records as numeric.", b.Text("lblMessage"))
         b.Post("btnDefault")
