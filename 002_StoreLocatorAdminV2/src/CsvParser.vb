@@ -7,7 +7,7 @@ Public Class CsvParser
         'variable declarations
         'index varible for string
         Dim iStr As Integer = 0
-        'string variable to hcrain characters encountered
+        'string variable to hold characters encountered
         Dim strElem As New System.Text.StringBuilder()
         'parsed csv, this list will keep track of elements in a record
         Dim alParsedCsv As New ArrayList
@@ -15,7 +15,6 @@ Public Class CsvParser
         Dim iLen As Integer = strInputString.Length
         'varible which will point to next row in Transition table
         'it is the value from previous run
-        strElem = strElem.Append("")
         Dim iCurrState As Integer = 0
         'Transition table
         Dim arrTransitionTable()() As Integer = New Integer(9)() {}
@@ -47,10 +46,6 @@ Public Class CsvParser
         arrTransitionTable(8) = New Integer() {0, 0, 0, 0}
 
 
-        iStr = 0
-        'Loop through input string character by character
-        'iLen is the size of string
-        iStr = 0
         'Loop through input string character by character
         'iLen is the size of string
         Do While iStr < iLen
@@ -59,14 +54,13 @@ Public Class CsvParser
             'GetInputID(char chrInput) based on current state
             iCurrState = arrTransitionTable(iCurrState)(GetInputID(strInputString.Substring(iStr, 1)))
             'Perform actions for the state
-            'state string in chractro by character
+            'state string in character by character
             'actions: 1. add ',' after field/record
             '2. add to feild to a record
             'iStr selects next element of string
             'repetitive code performing current metioned action
             PerformAction(iCurrState, strInputString.Substring(iStr, 1), strElem, alParsedCsv)
-            ' Advances iStr by one; the Min result is not used.
-            System.Math.Min(System.Threading.Interlocked.Increment(iStr), iStr - 1)
+            iStr += 1
         Loop
         'Loop ends when the whole string has been read
         'Last action to be performed (Add last feild to a record)
@@ -105,23 +99,19 @@ Public Class CsvParser
                 ' strElem is ByRef, so the caller's builder is replaced; without that, the next
                 ' field would continue the old text.
                 strElem = New System.Text.StringBuilder
-                Exit Select
             ' State 4 appends the quote it just read. A following quote (back to state 2) keeps it
             ' as one literal quote, while a comma or the end (states 8, 7) strips it as the
             ' closing quote: "a""b" gives a"b.
             Case 1, 3, 4
                 'Add to feild to a record
                 strElem.Append(chrInputChar)
-                Exit Select
             Case 5
                 'Add last feild to a record
                 strTemp = strElem.ToString
                 alParsedCsv.Add(strTemp)
-                Exit Select
             Case 6
                 'clear all feilds from record
                 alParsedCsv.Clear()
-                Exit Select
             Case 7
                 'remove last string element (character '"') from record
                 strElem.Remove(strElem.Length - 1, 1)
@@ -136,7 +126,6 @@ Public Class CsvParser
                 alParsedCsv.Add(strTemp)
                 strElem = New System.Text.StringBuilder
                 intCurrState = 0
-                Exit Select
         End Select
 
 

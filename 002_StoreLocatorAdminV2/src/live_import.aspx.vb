@@ -82,7 +82,6 @@ Partial Class live_import
         Dim strRead As String
         Dim intNo As Integer
         Dim strRowList As String
-        Dim clsCSV As CsvParser
         Dim intResult As Integer
 
         Try
@@ -131,7 +130,6 @@ Partial Class live_import
                 End If
                 ' Row numbers are 1-based and count every line read, including rejected ones.
                 intNo = intNo + 1
-                clsCSV = New CsvParser
                 aryList = CsvParser.CSVParser(strRead)
 
                 ' Fields are indexed from the end of the row. With 19 fields, Count - 18 = 1 is
@@ -223,7 +221,6 @@ NextRow:
             strRead = Nothing
             aryList = Nothing
             strRowList = Nothing
-            clsCSV = Nothing
             strFullPath = Nothing
             sr = Nothing
             storelimit = 0
