@@ -57,7 +57,6 @@ Public Class DatabaseUpload
     End Function
 
     Private Sub AddFiles()
-        Dim objEvtaDor As New StoreLocatorAdminV2.Wellatro.Lookup.EvtaDor
         Dim strFullPath As String
 
         Dim count As Integer = 0
@@ -83,10 +82,8 @@ Public Class DatabaseUpload
             Response.Write("DatabaseUpload-" & exp.Message & vbNewLine & "Row " & i & " incorrect.")
             File.Delete(strImportPath & Session.SessionID & ".csv")
         Finally
-            objEvtaDor = Nothing
             count = 0
             i = 0
-            Dim sql As String = Nothing
             strFullPath = Nothing
         End Try
     End Sub

@@ -113,20 +113,6 @@ Public Class License
 
         Catch ex As Exception
             Response.Write("LicenseGenerate-" & ex.Message)
-        Finally
-            Dim strProduct As String = Nothing
-            Dim strEmail As String = Nothing
-            Dim strAccMode As String = Nothing
-            Dim strOrderID As String = Nothing
-            Dim strPassword As String = Nothing
-            Dim strDownloadURL As String = Nothing
-            Dim strExpired As String = Nothing
-            Dim strComponentURL As String = Nothing
-            Dim strComponentFileName As String = Nothing
-            Dim strCompanyName As String = Nothing
-            Dim strUserManual As String = Nothing
-
-            Dim intResult As Integer = 0
         End Try
     End Sub
 
@@ -164,10 +150,7 @@ Public Class License
             Response.Write("SendEmail-" & ex.Message)
             Return False
         Finally
-            Dim strCE As String = Nothing
-
             objEmail = Nothing
-            Dim strPath As String = Nothing
         End Try
     End Function
 

@@ -63,15 +63,6 @@ Public Class evtadordesktop
             Response.Write("EvtaDorDesktop-" & ex.Message)
         Finally
             objEmail = Nothing
-            Dim strName As String = Nothing
-            Dim strProduct As String = Nothing
-            Dim strEmail As String = Nothing
-            Dim strOrderID As String = Nothing
-            Dim strPassword As String = Nothing
-            Dim strDownloadURL As String = Nothing
-            Dim strUserManual As String = Nothing
-            Dim strGenerateKey As String = Nothing
-            Dim intResult As Integer = Nothing
         End Try
     End Sub
 

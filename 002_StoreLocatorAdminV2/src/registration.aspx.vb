@@ -252,8 +252,6 @@ Partial Class registration
             Response.Write("SendEmail-" & ex.Message)
             SendMail = False
         Finally
-            Dim strTestMode As String
-            strTestMode = Nothing
             NEW_MAIL = Nothing
         End Try
     End Function
