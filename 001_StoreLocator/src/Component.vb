@@ -223,11 +223,11 @@ Public NotInheritable Class Component
                 ds.WriteXml(objMemStream, XmlWriteMode.WriteSchema)
                 objMemStream.Position = 0
                 Dim objStreamReader As StreamReader = New StreamReader(objMemStream)
-                strDataToReturn = objStreamReader.ReadToEnd().ToString()
+                strDataToReturn = objStreamReader.ReadToEnd()
                 objStreamReader.Close()
                 objMemStream.Close()
 
-                Return strDataToReturn.ToString(CultureInfo.CurrentCulture)
+                Return strDataToReturn
             End If
 
         Catch ex As Exception
@@ -382,11 +382,11 @@ Public NotInheritable Class Component
                 ds.WriteXml(objMemStream, XmlWriteMode.WriteSchema)
                 objMemStream.Position = 0
                 Dim objStreamReader As StreamReader = New StreamReader(objMemStream)
-                strDataToReturn = objStreamReader.ReadToEnd().ToString()
+                strDataToReturn = objStreamReader.ReadToEnd()
                 objStreamReader.Close()
                 objMemStream.Close()
 
-                Return strDataToReturn.ToString(CultureInfo.CurrentCulture)
+                Return strDataToReturn
             End If
 
 
@@ -507,11 +507,11 @@ Public NotInheritable Class Component
                 strSQL &= " WHERE ZIP_CODE IN (" & strSQLWhere & ")"
 
                 If strConnType.ToLower = "access" Or strConnType.ToLower = "xml" Then
-                    ds = ExecuteDataSet(strSQL.ToString(CultureInfo.CurrentCulture), strConnAccessZip, arrValues)
+                    ds = ExecuteDataSet(strSQL, strConnAccessZip, arrValues)
                 ElseIf strConnType.ToLower = "mssql" Then
-                    ds = ExecuteDataSet(strSQL.ToString(CultureInfo.CurrentCulture), strConnMsSqlZip, arrValues)
+                    ds = ExecuteDataSet(strSQL, strConnMsSqlZip, arrValues)
                 ElseIf strConnType.ToLower = "mysql" Then
-                    ds = ExecuteDataSet(strSQL.ToString(CultureInfo.CurrentCulture), strConnMySqlZip, arrValues)
+                    ds = ExecuteDataSet(strSQL, strConnMySqlZip, arrValues)
                 End If
 
                 'change default locale from env to protfolio website

@@ -228,7 +228,7 @@ Public Class StoreLocatorControl
         End Try
 
         Try
-            dsConfiguration = GarreNex.getConfiguration((configuration))
+            dsConfiguration = GarreNex.getConfiguration(configuration)
         Catch
             intCount += 1
             Response.Write("<center><span class=""fontredsmall"">Note " & intCount & ": Failed to get configuration." & "</font></center><br>")
@@ -315,7 +315,7 @@ Public Class StoreLocatorControl
                 storeCategory.UserID = Request.QueryString("uid")
             End If
 
-            dsCategory = GarreNex.getCategories((storeCategory))
+            dsCategory = GarreNex.getCategories(storeCategory)
 
             If dsCategory.Tables(0).Rows.Count > 0 Then
                 pnlCategories.Visible = True

@@ -97,8 +97,8 @@ Partial Class live_Configuration
 
             ' Text and value are both "miles" or "kilometers", matching the MEASUREMENT values
             ' selected in BindSetting.
-            ddlMeasurement.Items.Add(("miles"))
-            ddlMeasurement.Items.Add(("kilometers"))
+            ddlMeasurement.Items.Add("miles")
+            ddlMeasurement.Items.Add("kilometers")
 
         Catch ex As Exception
             Response.Write("BindMeasurement-" & ex.Message)
@@ -109,22 +109,22 @@ Partial Class live_Configuration
         Try
 
             If Application("SystemDefine") = True Then
-                ddlRadius.Items.Add(("System Define Radius"))
+                ddlRadius.Items.Add("System Define Radius")
                 ' -2, -1 and 0 are sentinel values for System Define, Invisible and No Search
                 ' Radius. The numeric entries get their text as value, so a stored "25" selects
                 ' "25".
                 ddlRadius.Items.FindByText("System Define Radius").Value = -2
             End If
-            ddlRadius.Items.Add(("Invisible"))
+            ddlRadius.Items.Add("Invisible")
             ddlRadius.Items.FindByText("Invisible").Value = -1
-            ddlRadius.Items.Add(("No Search Radius"))
+            ddlRadius.Items.Add("No Search Radius")
             ddlRadius.Items.FindByText("No Search Radius").Value = 0
-            ddlRadius.Items.Add(("5"))
-            ddlRadius.Items.Add(("10"))
-            ddlRadius.Items.Add(("25"))
-            ddlRadius.Items.Add(("50"))
-            ddlRadius.Items.Add(("100"))
-            ddlRadius.Items.Add(("250"))
+            ddlRadius.Items.Add("5")
+            ddlRadius.Items.Add("10")
+            ddlRadius.Items.Add("25")
+            ddlRadius.Items.Add("50")
+            ddlRadius.Items.Add("100")
+            ddlRadius.Items.Add("250")
 
         Catch ex As Exception
             Response.Write(ex.Message)
@@ -136,19 +136,19 @@ Partial Class live_Configuration
     Private Sub BindMaxRecords()
         Try
             If Application("SystemDefine") = True Then
-                ddlMaxRecord.Items.Add(("System Define Max Record"))
+                ddlMaxRecord.Items.Add("System Define Max Record")
                 ' These are the same sentinel values as in the radius list.
                 ddlMaxRecord.Items.FindByText("System Define Max Record").Value = -2
             End If
-            ddlMaxRecord.Items.Add(("Invisible"))
+            ddlMaxRecord.Items.Add("Invisible")
             ddlMaxRecord.Items.FindByText("Invisible").Value = -1
-            ddlMaxRecord.Items.Add(("No Max Record"))
+            ddlMaxRecord.Items.Add("No Max Record")
             ddlMaxRecord.Items.FindByText("No Max Record").Value = 0
-            ddlMaxRecord.Items.Add(("10"))
-            ddlMaxRecord.Items.Add(("25"))
-            ddlMaxRecord.Items.Add(("50"))
-            ddlMaxRecord.Items.Add(("100"))
-            ddlMaxRecord.Items.Add(("250"))
+            ddlMaxRecord.Items.Add("10")
+            ddlMaxRecord.Items.Add("25")
+            ddlMaxRecord.Items.Add("50")
+            ddlMaxRecord.Items.Add("100")
+            ddlMaxRecord.Items.Add("250")
 
         Catch ex As Exception
             Response.Write(ex.Message)
@@ -161,11 +161,11 @@ Partial Class live_Configuration
         Try
 
             ' The values 1 to 3 are the ACTIVE codes stored in the settings.
-            ddlActiveMap.Items.Add(("Google Map"))
+            ddlActiveMap.Items.Add("Google Map")
             ddlActiveMap.Items.FindByText("Google Map").Value = 1
-            ddlActiveMap.Items.Add(("MapQuest"))
+            ddlActiveMap.Items.Add("MapQuest")
             ddlActiveMap.Items.FindByText("MapQuest").Value = 2
-            ddlActiveMap.Items.Add(("Yahoo! Map"))
+            ddlActiveMap.Items.Add("Yahoo! Map")
             ddlActiveMap.Items.FindByText("Yahoo! Map").Value = 3
 
         Catch ex As Exception
@@ -384,7 +384,7 @@ Partial Class live_Configuration
                 ' ACTIVE must be 1, 2 or 3 to match BindActiveMap. Any other value throws, and the
                 ' outer handler then skips the Miscellaneous fields and the radius, record and
                 ' measurement lists below.
-                ddlActiveMap.SelectedValue = (GarreNex.DBNull(dts.Tables(0).Rows(0).Item("ACTIVE"), False))
+                ddlActiveMap.SelectedValue = GarreNex.DBNull(dts.Tables(0).Rows(0).Item("ACTIVE"), False)
 
                 '---Miscellaneous---
                 txtAdminMax.Text = GarreNex.DBNull(dts.Tables(0).Rows(0).Item("ADMINMAXRECORD"), True)
@@ -416,13 +416,13 @@ Partial Class live_Configuration
                     If tmp <> "" Then
 
                         If Application("SystemDefine") = True Then
-                            ddlRadius.Items.Add(("System Define Radius"))
+                            ddlRadius.Items.Add("System Define Radius")
                             ddlRadius.Items.FindByText("System Define Radius").Value = -2
                         End If
 
-                        ddlRadius.Items.Add(("Invisible"))
+                        ddlRadius.Items.Add("Invisible")
                         ddlRadius.Items.FindByText("Invisible").Value = -1
-                        ddlRadius.Items.Add(("No Search Radius"))
+                        ddlRadius.Items.Add("No Search Radius")
                         ddlRadius.Items.FindByText("No Search Radius").Value = 0
 
                         ' Each entry is used as both text and value, untrimmed. "5,10,25" adds 5,
@@ -444,13 +444,13 @@ Partial Class live_Configuration
                     If tmp1 <> "" Then
 
                         If Application("SystemDefine") = True Then
-                            ddlMaxRecord.Items.Add(("System Define Max Record"))
+                            ddlMaxRecord.Items.Add("System Define Max Record")
                             ddlMaxRecord.Items.FindByText("System Define Max Record").Value = -2
                         End If
 
-                        ddlMaxRecord.Items.Add(("Invisible"))
+                        ddlMaxRecord.Items.Add("Invisible")
                         ddlMaxRecord.Items.FindByText("Invisible").Value = -1
-                        ddlMaxRecord.Items.Add(("No Max Record"))
+                        ddlMaxRecord.Items.Add("No Max Record")
                         ddlMaxRecord.Items.FindByText("No Max Record").Value = 0
 
                         ' This range follows the same splitting rules as the radius range.
