@@ -120,7 +120,7 @@ Public Class License
         Dim objEmail As New Wellatro.Lookup.Email
         Try
             '//get email template and content
-            objEmail = GarreNex.ReadTemplete("STORELOCATOR.TXT", objEmail)
+            objEmail = GarreNex.ReadTemplate("STORELOCATOR.TXT", objEmail)
 
             '//replace all marker with real value
             objEmail.Subject = objEmail.Subject.Replace("<PRODUCT>", strProduct)

@@ -578,15 +578,15 @@ Public Class PreviewAdmin
         End Try
     End Sub
     Private Sub XMLReader(ByVal strXML As String)
-        Dim xmlrdrDeprec As XmlTextReader = Nothing
+        Dim reader As XmlTextReader = Nothing
         Dim ds As New DataSet
         Dim sr As System.IO.StringReader
         Dim dv As DataView
         Try
             If strXML <> "" Then
                 sr = New System.IO.StringReader(strXML)
-                xmlrdrDeprec = New XmlTextReader(sr)
-                ds.ReadXml(xmlrdrDeprec)
+                reader = New XmlTextReader(sr)
+                ds.ReadXml(reader)
                 If ds.Tables(0).Rows.Count > 0 Then
                     dgStoreLocator.Visible = True
                     lblSort.Visible = True
@@ -624,7 +624,7 @@ Public Class PreviewAdmin
             Throw
         Finally
             sr = Nothing
-            xmlrdrDeprec = Nothing
+            reader = Nothing
             If Not ds Is Nothing Then
                 ds.Dispose()
             End If

@@ -340,7 +340,7 @@ Public Class StoreLocatorControl
 
     Private Sub BindMiles()
         Dim DistanceRange As String = "5,10,25,50,100,250"
-        Dim diastanceArr As String()
+        Dim distanceArr As String()
         Dim i As Integer
 
         Try
@@ -349,10 +349,10 @@ Public Class StoreLocatorControl
             End If
 
             If DistanceRange <> "" Then
-                diastanceArr = DistanceRange.Split(Chr(44))
+                distanceArr = DistanceRange.Split(Chr(44))
 
-                For i = 0 To diastanceArr.Length - 1
-                    ddlMiles.Items.Add(diastanceArr(i))
+                For i = 0 To distanceArr.Length - 1
+                    ddlMiles.Items.Add(distanceArr(i))
                 Next
             End If
 
@@ -388,7 +388,7 @@ Public Class StoreLocatorControl
             Response.Write("<center><span class=""fontredsmall"">Note " & intCount & ": BindMiles-" & ex.Message & "</font></center><br>")
         Finally
             DistanceRange = Nothing
-            diastanceArr = Nothing
+            distanceArr = Nothing
             i = Nothing
         End Try
     End Sub
@@ -706,7 +706,7 @@ Public Class StoreLocatorControl
     End Sub
 
     Public Sub Item_Bound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs)
-        Dim radiusLeadingText As String = "Web Site"
+        Dim webSiteLeadingText As String = "Web Site"
         Dim emailLeadingText As String = "Email"
         Dim telLeadingText As String = "Tel No"
         Dim faxLeadingText As String = "Fax No"
@@ -735,7 +735,7 @@ Public Class StoreLocatorControl
             If dsConfiguration.Tables(0).Rows.Count > 0 Then
                 measurement = GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("MEASUREMENT"), True)
                 If dsConfiguration.Tables(0).Columns.Count > 39 Then
-                    radiusLeadingText = GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("CUSTOMWEBSITE"), True)
+                    webSiteLeadingText = GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("CUSTOMWEBSITE"), True)
                     emailLeadingText = GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("CUSTOMEMAIL"), True)
                     telLeadingText = GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("CUSTOMTELNO"), True)
                     faxLeadingText = GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("CUSTOMFAXNO"), True)
@@ -885,7 +885,7 @@ Public Class StoreLocatorControl
                 If lblIWebSite.Text = "" Or CDbl(GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("ENABLEWEBSITE"), False)) = 0 Then
                     lblIWebSite.Visible = False
                 Else
-                    lblIWebSite.Text = radiusLeadingText & ": <A href=""" & lblIWebSite.Text & """ target=""_blank"">" & lblIWebSite.Text & "</A><BR>"
+                    lblIWebSite.Text = webSiteLeadingText & ": <A href=""" & lblIWebSite.Text & """ target=""_blank"">" & lblIWebSite.Text & "</A><BR>"
                 End If
 
                 If lblICustom1.Text = "" Or GarreNex.DBNull(dsConfiguration.Tables(0).Rows(0).Item("ENABLECUSTOM1"), True) = "" Then

@@ -39,7 +39,7 @@ Public Class evtadordesktop
             Dim strGenerateKey As String = getRegisterKey(strEmail)
 
             '//get email template and content
-            objEmail = GarreNex.ReadTemplete("EVTADORDESKTOP.TXT", objEmail)
+            objEmail = GarreNex.ReadTemplate("EVTADORDESKTOP.TXT", objEmail)
 
             '//replace all marker with real value
             objEmail.Subject = objEmail.Subject.Replace("<PRODUCT>", strProduct)

@@ -197,9 +197,9 @@ Partial Class live_Configuration
 
         Dim dts As New DataSet
         Dim Configuration As New Lookup.Configuration
-        Dim tmp, tmp1 As String
-        tmp = ""
-        tmp1 = ""
+        Dim strDistanceRange, strMaxRecordRange As String
+        strDistanceRange = ""
+        strMaxRecordRange = ""
         Try
 
             ' strConnType was lowered when read, so "XML" in the configuration also matches.
@@ -412,8 +412,8 @@ Partial Class live_Configuration
                     ddlMeasurement.Items.FindByText(GarreNex.DBNull(dts.Tables(0).Rows(0).Item("CUSTOMMILES"), True)).Value = "miles"
                     ddlMeasurement.Items.Add(GarreNex.DBNull(dts.Tables(0).Rows(0).Item("CUSTOMKILOMETERS"), True))
                     ddlMeasurement.Items.FindByText(GarreNex.DBNull(dts.Tables(0).Rows(0).Item("CUSTOMKILOMETERS"), True)).Value = "kilometers"
-                    tmp = GarreNex.DBNull(dts.Tables(0).Rows(0).Item("CUSTOMDISTANCERANGE"), True)
-                    If tmp <> "" Then
+                    strDistanceRange = GarreNex.DBNull(dts.Tables(0).Rows(0).Item("CUSTOMDISTANCERANGE"), True)
+                    If strDistanceRange <> "" Then
 
                         If Application("SystemDefine") = True Then
                             ddlRadius.Items.Add("System Define Radius")
@@ -429,7 +429,7 @@ Partial Class live_Configuration
                         ' 10 and 25 after the fixed entries. "5, 10" adds " 10", which a stored
                         ' DEFAULTRADIUS of "10" does not match. An empty range gives the fixed list
                         ' of BindRadius.
-                        Dim strSplitDistance() As String = tmp.Split(",")
+                        Dim strSplitDistance() As String = strDistanceRange.Split(",")
 
                         Dim i As Integer
                         For i = 0 To strSplitDistance.Length - 1
@@ -440,8 +440,8 @@ Partial Class live_Configuration
                         BindRadius()
                     End If
 
-                    tmp1 = GarreNex.DBNull(dts.Tables(0).Rows(0).Item("CUSTOMMAXRECORDRANGE"), True)
-                    If tmp1 <> "" Then
+                    strMaxRecordRange = GarreNex.DBNull(dts.Tables(0).Rows(0).Item("CUSTOMMAXRECORDRANGE"), True)
+                    If strMaxRecordRange <> "" Then
 
                         If Application("SystemDefine") = True Then
                             ddlMaxRecord.Items.Add("System Define Max Record")
@@ -454,7 +454,7 @@ Partial Class live_Configuration
                         ddlMaxRecord.Items.FindByText("No Max Record").Value = 0
 
                         ' This range follows the same splitting rules as the radius range.
-                        Dim strMaxRecord() As String = tmp1.Split(",")
+                        Dim strMaxRecord() As String = strMaxRecordRange.Split(",")
 
                         Dim i As Integer
                         For i = 0 To strMaxRecord.Length - 1
@@ -828,7 +828,7 @@ Partial Class live_Configuration
         Else
             '------------------SQL Lighten------------'
             Dim Configuration As New Lookup.Configuration
-            Dim inti As Integer
+            Dim intResult As Integer
             Try
                 Configuration.Email = txtEmailAddress.Text
                 Configuration.Name = txtName.Text
@@ -990,11 +990,11 @@ Partial Class live_Configuration
                     Configuration.UserID = 1
                 End If
 
-                inti = GarreNex.updateConfiguration(Configuration)
+                intResult = GarreNex.updateConfiguration(Configuration)
 
                 ' Only a return of 1 counts as success. On success BindConfiguration refreshes
                 ' Session("Configuration") with the stored values.
-                If inti = 1 Then
+                If intResult = 1 Then
                     lblMessage.Text = "<font color=""black"">Status: New information updated.</font>"
                     BindConfiguration()
                 Else
@@ -1006,7 +1006,7 @@ Partial Class live_Configuration
                 Response.Write("SaveSetting-" & ex.Message)
             Finally
                 Configuration = Nothing
-                inti = Nothing
+                intResult = Nothing
 
             End Try
         End If

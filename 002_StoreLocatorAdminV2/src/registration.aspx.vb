@@ -235,7 +235,7 @@ Partial Class registration
         Dim NEW_MAIL As New Wellatro.Lookup.Email
 
         Try
-            NEW_MAIL = GarreNex.ReadTemplete("NEW_REGISTRATION.TXT", NEW_MAIL)
+            NEW_MAIL = GarreNex.ReadTemplate("NEW_REGISTRATION.TXT", NEW_MAIL)
             NEW_MAIL.Send_To = Session("WebUserEmail")
             NEW_MAIL.Body = CStr(NEW_MAIL.Body).Replace("<LOGINID>", txtEmail.Text)
             NEW_MAIL.Body = CStr(NEW_MAIL.Body).Replace("<NAME>", txtName.Text)

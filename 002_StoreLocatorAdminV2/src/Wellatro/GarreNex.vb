@@ -1368,7 +1368,7 @@ Namespace Wellatro
             End Try
         End Function
 
-        Public Function ReadTemplete(ByVal strFileName As String, ByVal oEmail As Email) As Email
+        Public Function ReadTemplate(ByVal strFileName As String, ByVal oEmail As Email) As Email
             Dim strCompletePath As String
             strCompletePath = strTemplatePath & strFileName
             Dim objReader As StreamReader = File.OpenText(strCompletePath)
@@ -1747,7 +1747,7 @@ Namespace Wellatro
 
 #End Region
 
-#Region "Encrtpy / Check Registration Key"
+#Region "Encrypt / Check Registration Key"
 
         Public Function EncryptString128Bit(ByVal vstrTextToBeEncrypted As String) As String
             Dim bytCipherText() As Byte = Nothing
@@ -1828,7 +1828,7 @@ Namespace Wellatro
             ' in a Memory Stream Object.
             Dim cspRM As New System.Security.Cryptography.RijndaelManaged
             Dim strPlaintext As String = String.Empty
-            Dim btyCipherText() As Byte = Convert.FromBase64String(vstrStringToBeDecrypted)
+            Dim bytCipherText() As Byte = Convert.FromBase64String(vstrStringToBeDecrypted)
             Dim lngStrLen As Long
 
 
@@ -1844,8 +1844,8 @@ Namespace Wellatro
 
             End If
             Dim bytKey1() As Byte = System.Text.Encoding.ASCII.GetBytes(strEncryptionKey.ToCharArray)
-            Dim bytTextIn(btyCipherText.Length) As Byte
-            Dim XferMS As New IO.MemoryStream(btyCipherText)
+            Dim bytTextIn(bytCipherText.Length) As Byte
+            Dim XferMS As New IO.MemoryStream(bytCipherText)
             Dim ctStream As CryptoStream
             Try
                 ctStream = New CryptoStream(XferMS, cspRM.CreateDecryptor(bytKey1, bytKey), System.Security.Cryptography.CryptoStreamMode.Read)
@@ -1863,20 +1863,20 @@ Namespace Wellatro
 
         Public Function StripNullCharacters(ByVal vstrStringWithNulls As String) As String
             Dim intPosition As Integer
-            Dim srtStringWithOutNulls As String
+            Dim strStringWithOutNulls As String
             intPosition = 1
-            srtStringWithOutNulls = vstrStringWithNulls
+            strStringWithOutNulls = vstrStringWithNulls
             Do While intPosition > 0
                 intPosition = InStr(intPosition, vstrStringWithNulls, vbNullChar)
                 If intPosition > 0 Then
-                    srtStringWithOutNulls = Left$(srtStringWithOutNulls, intPosition - 1) & Right$(srtStringWithOutNulls, Len(srtStringWithOutNulls) - intPosition)
+                    strStringWithOutNulls = Left$(strStringWithOutNulls, intPosition - 1) & Right$(strStringWithOutNulls, Len(strStringWithOutNulls) - intPosition)
                 End If
 
-                If intPosition > srtStringWithOutNulls.Length Then
+                If intPosition > strStringWithOutNulls.Length Then
                     Exit Do
                 End If
             Loop
-            Return srtStringWithOutNulls
+            Return strStringWithOutNulls
         End Function
 
 #End Region
