@@ -24,7 +24,6 @@ Public Class live_StoreMaintenance
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
     End Sub
-    Protected WithEvents lblMessahe As System.Web.UI.WebControls.Label
 
     'NOTE: The following procedure is required by the Web Form Designer
     'Do not modify it using the code editor.

@@ -9,7 +9,7 @@
 <uc:Header ID="Header1" runat="server" />
 <uc:Menu ID="Menu1" runat="server" />
 <h2>Stores</h2>
-<p><asp:Label ID="lblMessage" runat="server" /><asp:Label ID="lblMessahe" runat="server" /></p>
+<p><asp:Label ID="lblMessage" runat="server" /></p>
 <table>
 <tr><td>ZIP code</td><td><asp:TextBox ID="txtZipCode" runat="server" /></td></tr>
 <tr><td>Name</td><td><asp:TextBox ID="txtName" runat="server" /></td></tr>
